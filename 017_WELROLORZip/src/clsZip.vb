@@ -356,6 +356,7 @@ Public Class clsZip
 
                         ' Starting at -1 makes sure the read loop runs at least once.
                         Readed = -1
+                        CurrentCompressedSize = 0
                         mdblStartZip = Date.Now.ToOADate
                         Do Until Readed = 0
                             ' The buffer is allocated again on every pass at the current

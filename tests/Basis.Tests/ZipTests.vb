@@ -1,0 +1,62 @@
+Imports WELROLOR.Zip
+
+Public Class ZipTests
+    Private Shared Function NeuerOrdner() As String
+        Dim p As String = IO.Path.Combine(IO.Path.GetTempPath(), "ziptest_" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(p)
+        Return p
+    End Function
+
+    <Fact>
+    Public Sub OrdnerMitPasswortPackenDurchsuchenUndEntpacken()
+        Dim quelle As String = NeuerOrdner()
+        Dim rnd As New Random(7)
+        For i As Integer = 1 To 3
+            Dim data(20000 * i) As Byte
+            rnd.NextBytes(data)
+            IO.File.WriteAllBytes(IO.Path.Combine(quelle, "datei" & i & ".bin"), data)
+        Next
+        Dim archiv As String = IO.Path.Combine(NeuerOrdner(), "sicherung.zip")
+        Dim zip As New clsZip()
+        Dim prozente As New List(Of Double)
+        AddHandler zip.FileProgress, Sub(percent As Double, readspeed As Integer) prozente.Add(percent)
+        zip.AddDirectory(quelle)
+        zip.ZipFile = archiv
+        zip.Password = "geheim"
+        Assert.True(zip.Compress())
+        Assert.NotEmpty(prozente)
+        Assert.All(prozente, Sub(p) Assert.InRange(p, 0.0, 100.0))
+
+        Dim inhalt As ArrayList = New clsZip().Browse(archiv)
+        Assert.Equal({"datei1.bin", "datei2.bin", "datei3.bin"}, inhalt.Cast(Of String).OrderBy(Function(n) n).ToArray())
+
+        Dim ziel As String = NeuerOrdner()
+        Dim entpacken As New clsZip With {.ZipFile = archiv, .Password = "geheim"}
+        Assert.True(entpacken.DeCompress(ziel))
+        For i As Integer = 1 To 3
+            Assert.Equal(IO.File.ReadAllBytes(IO.Path.Combine(quelle, "datei" & i & ".bin")), IO.File.ReadAllBytes(IO.Path.Combine(ziel, "datei" & i & ".bin")))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub FalschesPasswortUndFehlendesArchivSchlagenFehl()
+        Dim quelle As String = NeuerOrdner()
+        IO.File.WriteAllText(IO.Path.Combine(quelle, "a.txt"), "Inhalt")
+        Dim archiv As String = IO.Path.Combine(NeuerOrdner(), "a.zip")
+        Dim zip As New clsZip With {.ZipFile = archiv, .Password = "richtig"}
+        zip.AddDirectory(quelle)
+        Assert.True(zip.Compress())
+
+        Dim ergebnis As clsZip.eZipSucces = clsZip.eZipSucces.Succesful
+        Dim falsch As New clsZip With {.ZipFile = archiv, .Password = "falsch"}
+        AddHandler falsch.EndProgress, Sub(s As clsZip.eZipSucces) ergebnis = s
+        Assert.False(falsch.DeCompress(NeuerOrdner()))
+        Assert.Equal(clsZip.eZipSucces.Failure, ergebnis)
+
+        Dim fehlt As New clsZip With {.ZipFile = IO.Path.Combine(quelle, "gibtesnicht.zip")}
+        Assert.False(fehlt.DeCompress(NeuerOrdner()))
+        Assert.Contains(fehlt.LogFile.Cast(Of String), Function(l) l.Contains("101400000002"))
+        fehlt.AbortOnError = True
+        Assert.ThrowsAny(Of Exception)(Sub() fehlt.DeCompress(NeuerOrdner()))
+    End Sub
+End Class
