@@ -85,11 +85,9 @@ Public Class WindowsUpdateAgent
         Try
             Dim iCtr As Integer = 0
             Dim objUpdate, objInstaller, objUpdateList As Object
-            Dim ot As Type
 
 
-            ot = Type.GetTypeFromProgID("Microsoft.Update.UpdateColl")
-            objUpdateList = Activator.CreateInstance(ot)
+            objUpdateList = CreateObject("Microsoft.Update.UpdateColl")
 
             RaiseEvent StartTransaction(eUpdateAction.Install)
             ' The list is cleared before searching again because AddUpdate appends, so without
@@ -114,7 +112,7 @@ Public Class WindowsUpdateAgent
 
                         ' A fresh collection for each update, so each installer call handles
                         ' exactly one update.
-                        objUpdateList = Activator.CreateInstance(ot)
+                        objUpdateList = CreateObject("Microsoft.Update.UpdateColl")
                         Dim WantsToReadEula As Boolean
                         WantsToReadEula = Update.EulaText.Length <> 0
                         ' Licence terms are accepted only when the update has licence text and it
@@ -146,14 +144,12 @@ Public Class WindowsUpdateAgent
     Public Function DownloadWindowsUpdates() As Boolean
         Dim iCtr As Integer = 0
         Dim objDownloader, objUpdateList As Object
-        Dim oType As Type
 
 
-        oType = Type.GetTypeFromProgID("Microsoft.Update.UpdateColl")
 
         RaiseEvent StartTransaction(eUpdateAction.Download)
         Try
-            objUpdateList = Activator.CreateInstance(oType)
+            objUpdateList = CreateObject("Microsoft.Update.UpdateColl")
             ' The download works on the list from the last search and does not search again;
             ' without a search the list is Nothing and this throws.
             If Not marUpdates Is Nothing Then
@@ -201,14 +197,11 @@ Public Class WindowsUpdateAgent
 
     Public Function CheckForWindowsUpdates() As Long
         Dim UpdateSearcher, SearchResult As Object
-        Dim UpdateType As Type
         Dim lngReturn As Long = 0
         Dim UpdateToSearch As String = ""
 
 
-        UpdateType = Type.GetTypeFromProgID(LIBTOUSE)
-
-        UpdateSearcher = Activator.CreateInstance(UpdateType)
+        UpdateSearcher = CreateObject(LIBTOUSE)
 
         RaiseEvent StartTransaction(eUpdateAction.Searching)
 
@@ -288,10 +281,7 @@ Public Class WindowsUpdateAgent
     ''' A single session is created per instance and is shared by the installer and the downloader.
     ''' </summary>
     Public Sub New()
-        Dim ot As Type
-        ot = Type.GetTypeFromProgID("Microsoft.Update.Session")
-
-        moUpdateSession = Activator.CreateInstance(ot)
+        moUpdateSession = CreateObject("Microsoft.Update.Session")
     End Sub
 
 End Class
