@@ -96,6 +96,9 @@ namespace IxvaBex
             }
         }
 
+        // The event interface's events, routed to the add_/remove_ methods above.
+        event __clsRecordset_RepositionEventHandler __clsRecordset_Event.Reposition { add { this.add_Reposition(value); } remove { this.remove_Reposition(value); } }
+
         public __clsRecordset_EventProvider(object RCWObject)
         {
             this.m_ConnectionPointContainer = (IConnectionPointContainer) RCWObject;
@@ -103,7 +106,6 @@ namespace IxvaBex
 
         public void Dispose()
         {
-            this.Finalize();
             GC.SuppressFinalize(this);
         }
     }

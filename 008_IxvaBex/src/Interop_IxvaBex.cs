@@ -18,6 +18,8 @@ namespace IxvaBex
     [DefaultMember("Fields")]
     public class clsRecordsetClass : IxvaBex.clsRecordset, IxvaBex.__clsRecordset_Event, IxvaBex._clsRecordset
     {
+        public virtual extern event IxvaBex.__clsRecordset_RepositionEventHandler Reposition;
+
         
         /// <summary>
         /// Every member here is an extern runtime stub. The body lives in the COM component, and

@@ -264,14 +264,18 @@ namespace LorveLio
         /// a COM object queries it for IConnectionPointContainer and throws InvalidCastException if
         /// the object lacks it.
         /// </summary>
+        // The event interface's events, routed to the add_/remove_ methods above.
+        event __clsSQLServer_ProcessEventHandler __clsSQLServer_Event.Process { add { this.add_Process(value); } remove { this.remove_Process(value); } }
+        event __clsSQLServer_ErrorMsgEventHandler __clsSQLServer_Event.ErrorMsg { add { this.add_ErrorMsg(value); } remove { this.remove_ErrorMsg(value); } }
+        event __clsSQLServer_OnStateChangedEventHandler __clsSQLServer_Event.OnStateChanged { add { this.add_OnStateChanged(value); } remove { this.remove_OnStateChanged(value); } }
+        event __clsSQLServer_StateMsgEventHandler __clsSQLServer_Event.StateMsg { add { this.add_StateMsg(value); } remove { this.remove_StateMsg(value); } }
+        event __clsSQLServer_RestartServerMsgEventHandler __clsSQLServer_Event.RestartServerMsg { add { this.add_RestartServerMsg(value); } remove { this.remove_RestartServerMsg(value); } }
+
         public __clsSQLServer_EventProvider(object container) {
             this.m_ConnectionPointContainer = ((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)(container));
         }
         
         public void Dispose() {
-            // SuppressFinalize follows the explicit call so that the garbage collector does not
-            // run the finalizer for this object a second time.
-            this.Finalize();
             System.GC.SuppressFinalize(this);
         }
     }
@@ -607,9 +611,6 @@ namespace LorveLio
         }
         
         public void Dispose() {
-            // SuppressFinalize follows the explicit call so that the finalizer does not run again
-            // for this object.
-            this.Finalize();
             System.GC.SuppressFinalize(this);
         }
     }

@@ -223,6 +223,12 @@ namespace LorveLio {
     [ComSourceInterfaces("LorveLio.__clsSQLServer\0\0")]
     [TypeLibType((short) 2)]
     public class clsSQLServerClass : _clsSQLServer, clsSQLServer, __clsSQLServer_Event {
+        public virtual extern event __clsSQLServer_ProcessEventHandler Process;
+        public virtual extern event __clsSQLServer_ErrorMsgEventHandler ErrorMsg;
+        public virtual extern event __clsSQLServer_OnStateChangedEventHandler OnStateChanged;
+        public virtual extern event __clsSQLServer_StateMsgEventHandler StateMsg;
+        public virtual extern event __clsSQLServer_RestartServerMsgEventHandler RestartServerMsg;
+
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1610809388)]
         public virtual extern bool CreateDatabase(

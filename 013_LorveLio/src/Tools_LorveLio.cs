@@ -67,4 +67,25 @@ namespace LorveLio {
 
     [ComVisible(false)]
     public delegate void __clsSQLServer_ProcessEventHandler([In] int Percent, [In] int MaxNumber);
+
+    [ComVisible(false)]
+    public delegate void __clsSQLServer_ErrorMsgEventHandler([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sError, [In, Out] ref bool bAbort);
+
+    [ComVisible(false)]
+    public delegate void __clsSQLServer_StateMsgEventHandler([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sStatus, [In, Out] ref bool bAbort);
+
+    [ComVisible(false)]
+    public delegate void __clsSQLServer_RestartServerMsgEventHandler([In, Out, MarshalAs(UnmanagedType.Struct)] ref object sMessage, [In, Out] ref bool bAbort);
+
+    [ComVisible(false)]
+    public delegate void __clsMandantenDialog_BackupProgressEventHandler([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sMessage, [In, Out] ref int Percent);
+
+    [ComVisible(false)]
+    public delegate void __clsMandantenDialog_BeforeSQLEventHandler([In, Out, MarshalAs(UnmanagedType.BStr)] ref string SQL, [In, Out, MarshalAs(UnmanagedType.Interface)] ref IxvaBex.clsConnection oCon);
+
+    [ComVisible(false)]
+    public delegate void __clsMandantenDialog_AfterSQLEventHandler([In, Out, MarshalAs(UnmanagedType.BStr)] ref string SQL, [In, Out, MarshalAs(UnmanagedType.Interface)] ref IxvaBex.clsConnection oCon);
+
+    [ComVisible(false)]
+    public delegate void __clsMandantenDialog_OnErrorSQLEventHandler([In, Out, MarshalAs(UnmanagedType.BStr)] ref string SQL, [In, Out, MarshalAs(UnmanagedType.Interface)] ref IxvaBex.clsConnection oCon);
 }

@@ -15,6 +15,7 @@ namespace LorveLio
     {
         [DispId(1610809411)]
         [return: MarshalAsAttribute(UnmanagedType.Struct)]
+        [TypeLibFunc(1)]
         object ShowMandantenDialog();
         /// <summary>
         /// Every argument is passed by reference with its own default, so a host may omit trailing
@@ -31,12 +32,16 @@ namespace LorveLio
         /// together and never give them separate ids.
         /// </summary>
         [DispId(1745027135)]
+        [TypeLibFunc(64)]
         void set_AskWhenBackup([In][Out] ref bool p0);
         [DispId(1745027135)]
+        [TypeLibFunc(64)]
         bool get_AskWhenBackup();
         [DispId(1745027134)]
+        [TypeLibFunc(64)]
         void set_Backup([In][Out] ref bool p0);
         [DispId(1745027134)]
+        [TypeLibFunc(64)]
         bool get_Backup();
         /// <summary>
         /// Returns a VARIANT rather than a typed value, so callers must check the runtime type
@@ -62,6 +67,7 @@ namespace LorveLio
         /// </summary>
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(1610809421)]
+        [TypeLibFunc(1)]
         IxvaBex.clsConnection GetConnectionClone();
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(1610809422)]
@@ -70,14 +76,19 @@ namespace LorveLio
         [DispId(1610809423)]
         string GetApplication();
         [DispId(1745027133)]
+        [TypeLibFunc(64)]
         bool get_AllDatabases();
         [DispId(1745027133)]
+        [TypeLibFunc(64)]
         void set_AllDatabases([In][Out] ref bool p0);
         [DispId(1610809425)]
+        [TypeLibFunc(1)]
         void BackupDatabase();
         [DispId(1745027132)]
+        [TypeLibFunc(64)]
         void set_GUILessBackup([In][Out] ref bool p0);
         [DispId(1745027132)]
+        [TypeLibFunc(64)]
         bool get_GUILessBackup();
         /// <summary>
         /// Error state is read through these two calls after a method returns false; they are only
