@@ -163,7 +163,7 @@ Public Class clsErrorHandler
 
 
             Dim lizenz As New WELROLOR.Lizenz.Lizenz
-            strKDNr = lizenz.GetLizenzStringByKey(WELROLOR.Lizenz.Lizenz.enmLiz.lizKundenNummer)
+            strKDNr = lizenz.GetLizenzStringByKey(WELROLOR.Lizenz.Lizenz.enmLiz.KdKundenNr)
 
             ' A new instance is created for each send, and WithEvents reattaches moNet_progress to
             ' it.
