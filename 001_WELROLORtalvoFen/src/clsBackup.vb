@@ -1,4 +1,4 @@
-Imports WELROLOR.Tools.Zip
+Imports WELROLOR.Zip
 Imports System.ComponentModel
 Imports WELROLOR.Tools
 Imports WELROLOR.Network
@@ -66,13 +66,13 @@ Public Class clsBackup
         Dim odt As DataTable = Nothing
         Try
 
-            AddHandler WELROLOR.X5Backup.clsX5MandantenInfo.Progress, AddressOf Underprogress
+            AddHandler WELROLOR.Backup.X5Backup.clsX5MandantenInfo.Progress, AddressOf Underprogress
 
-            odt = WELROLOR.X5Backup.clsX5MandantenInfo.GetX5Mandanten()
+            odt = WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetX5Mandanten()
 
         Catch ex As Exception
             AddLog(ex.Message)
-            For Each Errorstring As String In WELROLOR.X5Backup.clsX5MandantenInfo.Errors
+            For Each Errorstring As String In WELROLOR.Backup.X5Backup.clsX5MandantenInfo.Errors
                 AddLog(Errorstring)
             Next
             AddLog("---")
@@ -292,7 +292,7 @@ Public Class clsBackup
             Next
             RaiseEvent Progress(2, 2, "Prüfen der Wiederherstellungseinstellungen")
             ''Prüfe die Verbindung zum Datenbankserver :-)
-            If blnRestorePossible Then blnRestorePossible = WELROLOR.X5Backup.clsServerInfo.CheckServer(moRestorConfig.DBServer, moRestorConfig.DBUser, moRestorConfig.DBPasswort)
+            If blnRestorePossible Then blnRestorePossible = WELROLOR.Backup.X5Backup.clsServerInfo.CheckServer(moRestorConfig.DBServer, moRestorConfig.DBUser, moRestorConfig.DBPasswort)
             If blnRestorePossible Then
 
 
@@ -659,12 +659,12 @@ Public Class clsBackup
                 AddLog("")
                 AddLog("Laufwerk wird nun fest in der Datenbank geschrieben")
                 AddLog("  Suche den angelegten Mandanten")
-                For Each odr As DataRow In WELROLOR.X5Backup.clsX5MandantenInfo.GetX5Mandanten.Rows
+                For Each odr As DataRow In WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetX5Mandanten.Rows
 
                     If odr.Item("Mandantenname") = Mandantname Then
                         AddLog("  Mandant '" & odr.Item("mandantenname") & "' gefunden, ID: " & odr.Item("ID"))
-                        WELROLOR.X5Backup.clsX5MandantenInfo.SetPrintserverPathFromMandant(odr.Item("ID"), moConfig.NetzlaufwerkBuchstabe & ":\X5PrintServer-" & Mandantname)
-                        For Each Errorstring As String In WELROLOR.X5Backup.clsX5MandantenInfo.Errors
+                        WELROLOR.Backup.X5Backup.clsX5MandantenInfo.SetPrintserverPathFromMandant(odr.Item("ID"), moConfig.NetzlaufwerkBuchstabe & ":\X5PrintServer-" & Mandantname)
+                        For Each Errorstring As String In WELROLOR.Backup.X5Backup.clsX5MandantenInfo.Errors
                             AddLog("    " & Errorstring)
                         Next
                         Exit For
@@ -709,7 +709,7 @@ Public Class clsBackup
                 'Prüfe ob es eine Datenbank oder 2 gibt... wobei die 2te mit 1 anfängt...
                 For Each sFilename As String In System.IO.Directory.GetFiles(System.Convert.ToString(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\").Replace("\\", "\"), "*.bak")
                     'Prüfen ob diese Datenbank schon existiert..
-                    For Each oDr As DataRow In WELROLOR.X5Backup.clsX5MandantenInfo.GetX5Mandanten.Select("Mandantenname LIKE '" & Replace(Mandantenname, "'", "''") & "'")
+                    For Each oDr As DataRow In WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetX5Mandanten.Select("Mandantenname LIKE '" & Replace(Mandantenname, "'", "''") & "'")
                         If oDr.Item("Mandantenname") = Mandantenname Then
                             'Diesen Mandanten gibt es schon Frage den User was er machen will :-)
                             Me.AddLog("     Benutzerfrage: Ein Mandant mit dem Namen: " & Mandantenname & " existiert schon, soll ein 2ter angelegt werden 'Ja' oder soll dieser Mandant überschrieben werden 'Nein'" & Environment.NewLine & "Sollten Sie sich nicht sicher sein, empfehlen wir 'Ja' zu wählen um ein 2ten Mandanten anzulegen")
@@ -724,9 +724,9 @@ Public Class clsBackup
                                 'FRage abarbeiten der user will einen zweiten Mandanten anlegen...
                                 Me.AddLog("       ->User: Es soll ein 2ter Mandant angelegt werden")
                                 blnOverwrite = False
-                                Mandantenname &= CStr(WELROLOR.X5Backup.clsX5MandantenInfo.GetX5Mandanten.Select("Mandantenname LIKE '" & Replace(Mandantenname, "'", "''") & "'").Length)
+                                Mandantenname &= CStr(WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetX5Mandanten.Select("Mandantenname LIKE '" & Replace(Mandantenname, "'", "''") & "'").Length)
                                 Me.AddLog("      Restore Logging:")
-                                For Each Errorstring As String In WELROLOR.X5Backup.clsX5MandantenInfo.Errors
+                                For Each Errorstring As String In WELROLOR.Backup.X5Backup.clsX5MandantenInfo.Errors
                                     Me.AddLog("        " & Errorstring)
                                 Next
                                 Me.AddLog("      Restore Logging End")
@@ -742,9 +742,9 @@ Public Class clsBackup
                         Me.AddLog("      ->Prüfen Sie ihre Datensicherung!")
                     End If
 
-                    strCatalogname = WELROLOR.X5Backup.clsX5MandantenInfo.RestoreX5DB(sFilename, Mandantenname, moRestorConfig.DBServer, moRestorConfig.DBUser, moRestorConfig.DBPasswort, blnOverwrite)
+                    strCatalogname = WELROLOR.Backup.X5Backup.clsX5MandantenInfo.RestoreX5DB(sFilename, Mandantenname, moRestorConfig.DBServer, moRestorConfig.DBUser, moRestorConfig.DBPasswort, blnOverwrite)
                     If strCatalogname.Length <> 0 Then
-                        For Each odr As DataRow In WELROLOR.X5Backup.clsX5MandantenInfo.GetX5Mandanten.Select("Mandantenname LIKE '" & Replace(Mandantenname, "'", "''") & "'")
+                        For Each odr As DataRow In WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetX5Mandanten.Select("Mandantenname LIKE '" & Replace(Mandantenname, "'", "''") & "'")
                             RestoreDB = CStr(odr.Item("catalog"))
                             Exit For
                         Next
@@ -754,13 +754,13 @@ Public Class clsBackup
                         Me.AddLog("Datenrücksicherung Mandant " & Mandantenname & " nicht erfolgreich")
                     End If
 
-                    For Each Errorstring As String In WELROLOR.X5Backup.clsX5MandantenInfo.Errors
+                    For Each Errorstring As String In WELROLOR.Backup.X5Backup.clsX5MandantenInfo.Errors
                         Me.AddLog("  " & Errorstring)
                     Next
 
                     'Errors Löschen
-                    For i As Integer = WELROLOR.X5Backup.clsX5MandantenInfo.Errors.Count - 1 To 0 Step -1
-                        WELROLOR.X5Backup.clsX5MandantenInfo.Errors.RemoveAt(i)
+                    For i As Integer = WELROLOR.Backup.X5Backup.clsX5MandantenInfo.Errors.Count - 1 To 0 Step -1
+                        WELROLOR.Backup.X5Backup.clsX5MandantenInfo.Errors.RemoveAt(i)
                     Next
 
                     'Entpackte Datenbank löschen...
@@ -876,7 +876,7 @@ Public Class clsBackup
         SearchForRestoreServer = False
         Try
             If WELROLORProgramm = eProgramm.X5ProPlus Then
-                SearchForRestoreServer = WELROLOR.X5Backup.clsServerInfo.CheckServer(oRestorConf.DBServer, oRestorConf.DBUser, oRestorConf.DBPasswort)
+                SearchForRestoreServer = WELROLOR.Backup.X5Backup.clsServerInfo.CheckServer(oRestorConf.DBServer, oRestorConf.DBUser, oRestorConf.DBPasswort)
             End If
         Catch ex As Exception
             Throw ex
@@ -1172,15 +1172,15 @@ Public Class clsBackup
                 RaiseEvent Progress(1, 4, "Sichern der Datenbanken (je nach Datenbank, kann dieser Vorgang einige Minuten dauern)")
                 For Each lngdatenbank As Integer In moConfig.X5Catalogs
                     RaiseEvent Progress(1, 4, "Sichern der Datenbanken " & CStr(intCountProgress + 1) & " von " & moConfig.X5Catalogs.Count & " (je nach Datenbank, kann dieser vorgang einige Minuten dauern)")
-                    AddLog("  Erstelle Backup von Datenbank " & WELROLOR.X5Backup.clsX5MandantenInfo.GetMandantenName(lngdatenbank))
-                    If WELROLOR.X5Backup.clsX5MandantenInfo.SaveX5DB(lngdatenbank, BackupDI.FullName) Then
-                        AddLog("    Sicherung Mandant " & WELROLOR.X5Backup.clsX5MandantenInfo.GetMandantenName(lngdatenbank) & " erfolgreich")
+                    AddLog("  Erstelle Backup von Datenbank " & WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetMandantenName(lngdatenbank))
+                    If WELROLOR.Backup.X5Backup.clsX5MandantenInfo.SaveX5DB(lngdatenbank, BackupDI.FullName) Then
+                        AddLog("    Sicherung Mandant " & WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetMandantenName(lngdatenbank) & " erfolgreich")
                         ozip = New clsZip
                         oClsRVwerte = New clsSicherungsSatzConfig
                         oClsRVwerte.MandantID = lngdatenbank
-                        oClsRVwerte.Mandantenname = WELROLOR.X5Backup.clsX5MandantenInfo.GetMandantenName(lngdatenbank)
+                        oClsRVwerte.Mandantenname = WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetMandantenName(lngdatenbank)
                         oClsRVwerte.Mandantenname = oClsRVwerte.Mandantenname.Replace("\", "_")
-                        For Each odb As System.IO.FileInfo In BackupDI.GetFiles(WELROLOR.X5Backup.clsX5MandantenInfo.GetDBName(lngdatenbank) & "*.bak")
+                        For Each odb As System.IO.FileInfo In BackupDI.GetFiles(WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetDBName(lngdatenbank) & "*.bak")
 
                             oClsRVwerte.Backupname = odb.Name.Replace(".bak", ".zip")
                             ozip.Files.Add(odb.FullName)
@@ -1238,7 +1238,7 @@ Public Class clsBackup
                     Else
                         oClsRVwerte = New clsSicherungsSatzConfig
                         oClsRVwerte.MandantID = lngdatenbank
-                        oClsRVwerte.Mandantenname = WELROLOR.X5Backup.clsX5MandantenInfo.GetMandantenName(lngdatenbank)
+                        oClsRVwerte.Mandantenname = WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetMandantenName(lngdatenbank)
                         oClsRVwerte.Mandantenname = oClsRVwerte.Mandantenname.Replace("\", "_")
 
                         AddLog("  Mandant " & CStr(lngdatenbank) & "(" & oClsRVwerte.Mandantenname & ") konnte nicht gesichert werden.. es ist möglich, dass sich der Mandant nicht auf diesem Rechner befindet!")
@@ -1447,7 +1447,8 @@ Public Class clsBackup
 
     End Sub
 
-    Private Sub moBurner_EndProgress(ByVal failed As Boolean) Handles moBurner.EndProgress
+    Private Sub moBurner_EndProgress(ByVal succeeded As Boolean, ByVal ErrMsg As String, ByVal ErrNr As Long) Handles moBurner.EndProgress
+        Dim failed As Boolean = Not succeeded ' clsBurner raises EndProgress with the success flag first
         Me.mblnIsBurning = False
         If failed = False Then
             Dim strErrorLogString As String

@@ -1,6 +1,6 @@
 Imports System.io
 Imports System.ComponentModel
-Imports WELROLOR.X5Backup
+Imports WELROLOR.Backup.X5Backup
 Public Class clsOption
     Private TALVOFEN_ERR_NICHT_UNTERSTUETZTE_BJB_DATEI_TXT As String = "Bei der angegebenen Backupconfigurationsdatei handelt es sich um eine alte Backupdatei!" & Environment.NewLine & "Bitte Konfigurieren Sie das Backupprogramm erneut!" & Environment.NewLine & "" & Environment.NewLine & "Es wurde versucht die Konfiguration zu Importieren, allerdings nutzen Sie eine nicht mehr unterstütze Version der Konfigurationsdatei." & Environment.NewLine
     Private mblnX5Calatog As Boolean
@@ -12,6 +12,7 @@ Public Class clsOption
     Private mblnEncrypt As Boolean = True
     Private mblnSaveFTP As Boolean
     Private mblnSaveTERRAFTP As Boolean
+    Private mblnTresorIntern As Boolean
     Private mblnSaveOnCD As Boolean
     Private mintCDRecorder As Integer
     Private mblnSaveOnDisk As Boolean
@@ -100,6 +101,14 @@ Public Class clsOption
         End Get
         Set(ByVal Value As Boolean)
             mblnSaveTERRAFTP = Value
+        End Set
+    End Property
+    <Category("Sicherungsoptionen"), Description("WELROLOR Tresor intern (ohne Benutzerordner)")> Public Property WELROLORTresorIntern() As Boolean
+        Get
+            Return mblnTresorIntern
+        End Get
+        Set(ByVal Value As Boolean)
+            mblnTresorIntern = Value
         End Set
     End Property
     <Category("Sicherungsoptionen"), Description("Auf CD,DVD oder anderen Optischen Datenträger sichern")> Public Property CD() As Boolean
@@ -310,6 +319,7 @@ Public Class clsOption
                 rwOptions("OtherFiles") = mblnOtherFiles
                 rwOptions("saveFTP") = mblnSaveFTP
                 rwOptions("SaveWELROLOR") = mblnSaveTERRAFTP
+                rwOptions("SaveWELROLORIntern") = mblnTresorIntern
                 rwOptions("SaveOptical") = mblnSaveOnCD
                 rwOptions("SaveDisk") = mblnSaveOnDisk
                 rwOptions("DiskPath") = mstrDisk
@@ -348,7 +358,7 @@ Public Class clsOption
                 If Filename.EndsWith(".buj") = False Then
                     Filename &= ".buj"
                 End If
-                .WriteXml(Filename)
+                .WriteXml(Filename, XmlWriteMode.WriteSchema) ' mit Schema: sonst liest ReadXml die Tabelle "Directory" (Spalte "Directory") verschachtelt zurück
                 mblnReturn = True
             Catch ex As Exception
                 Throw ex
@@ -394,6 +404,7 @@ Public Class clsOption
                                         mstrFTPUser = CType(rwOptions("FTPUser"), String)
                                         mstrFTPPasswort = CType(rwOptions("FTPPassword"), String)
                                         mblnEncrypt = CType(rwOptions("encrypt"), Boolean)
+                                        mblnTresorIntern = CType(rwOptions("SaveWELROLORIntern"), Boolean)
                                     Catch ex As Exception
 
                                     End Try
@@ -685,6 +696,7 @@ Public Class clsOption
 
             dtReturn.Columns.Add("saveFTP", GetType(Boolean))
             dtReturn.Columns.Add("SaveWELROLOR", GetType(Boolean))
+            dtReturn.Columns.Add("SaveWELROLORIntern", GetType(Boolean))
             dtReturn.Columns.Add("SaveOptical", GetType(Boolean))
             dtReturn.Columns.Add("SaveDisk", GetType(Boolean))
             dtReturn.Columns.Add("DiskPath", GetType(String))

@@ -493,13 +493,13 @@ Public Class clsX5MandantenInfo
             oMdaten.MandantenName = "DasiTest"
 
             blMandantAngelegt = oMDialog.CreateMandant(oMdaten, "dasi")
-            oMDialog.setMandantByIndex("dasi", 1)
 
             If blMandantAngelegt = False Then
                 enm = enmMandantVerify.Failure
                 enm = enmMandantVerify.Failure
                 Throw New Exception("Ein Fehler trat in der Mandantenkomponente auf:" & oMDialog.lasterrorMSG & " Fehlernummer:" & oMDialog.lasterrornumber)
             End If
+            oMDialog.setMandantByIndex("dasi", 1)
 
             enm = enmMandantVerify.Created
 

@@ -1,0 +1,104 @@
+' Runs clsBackup as the program (007) joins it: 015's WELROLOR.Backup.clsBackup, and 001's
+' WELROLOR.talvoFen.clsBackup for the archive itself (015 stops at its licence check, key 5650).
+' Needs MONO_IOMAP=all (the code joins paths with "\") and the X5 stand-in (stubs/X5).
+Imports WELROLOR.Zip
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class BackupTests
+
+    Private ReadOnly mRoot As String = StandIn.X5Installation()
+    Private mMeldung As String = ""
+
+    Private Sub Meldung(ByVal txt As String, ByRef Answer As Object)
+        mMeldung = txt
+    End Sub
+
+    <Fact>
+    Public Sub OptionsSavedToBujLoadBack()
+        Dim sDir As String = StandIn.NewFolder()
+        Dim sBelege As String = Path.Combine(mRoot, "Belege", "Muster")
+        With New WELROLOR.Backup.clsBackup(sDir).Config
+            .OnDisk = False
+            .WELROLORTresor = True
+            .WELROLORTresorIntern = True
+            .Encrypt = False
+            .FTPServer = "ftp://vault1.example"
+            .FTPUser = "kunde"
+            .FTPPasswort = "geheim"
+            .X5Catalogs.Add(1)
+            .OtherFolders.Add(sDir)
+            .AddPrintserver(1, sBelege, True, False, True, False)
+            Assert.True(.SaveOptions(sDir, "Auftrag.buj"))
+        End With
+
+        Dim oConfig As WELROLOR.talvoFen.clsOption = New WELROLOR.Backup.clsBackup(sDir).Config
+        Assert.True(oConfig.LoadOptions(Path.Combine(sDir, "Auftrag.buj")))
+        Assert.False(oConfig.OnDisk)
+        Assert.True(oConfig.WELROLORTresor)
+        Assert.True(oConfig.WELROLORTresorIntern)
+        Assert.False(oConfig.Encrypt)
+        Assert.Equal("geheim", oConfig.FTPPasswort)
+        Assert.Equal(1, CInt(Assert.Single(oConfig.X5Catalogs)))
+        Assert.Equal(sDir, Assert.Single(oConfig.OtherFolders))
+        Dim oRow As DataRow = Assert.Single(oConfig.Printserver.Rows.Cast(Of DataRow))
+        Assert.Equal({"1", sBelege, "True", "False", "True", "False", "Muster GmbH"}, oRow.ItemArray.Select(Function(v) CStr(v)))
+    End Sub
+
+    <Fact>
+    Public Sub BackupWithoutLicenceEndsWithTheLicenceMessage()
+        Dim sZiel As String = StandIn.NewFolder()
+        Dim oBackup As New WELROLOR.Backup.clsBackup(sZiel)
+        AddHandler oBackup.Message, AddressOf Meldung
+        oBackup.Config.OnDisk = True
+        oBackup.Config.BackupPath = Path.Combine(sZiel, "Sicherung.zip")
+        oBackup.Config.X5Catalogs.Add(1)
+
+        oBackup.BackItUp()
+
+        Assert.Contains("nicht über die erforderliche Lizenz verfügen", mMeldung)
+        Assert.Contains(oBackup.Log, Function(s) s.Contains("nicht über die erforderliche Lizenz verfügen"))
+        Assert.Empty(Directory.GetFiles(sZiel))
+    End Sub
+
+    <Fact>
+    Public Sub BackupToDiskWritesTheArchiveThatReadsBack()
+        Dim sBelege As String = Path.Combine(mRoot, "Belege", "Muster")
+        File.WriteAllText(Path.Combine(sBelege, "Rechnung 1.lst"), "Beleg")
+        Dim sWeitere As String = StandIn.NewFolder()
+        File.WriteAllText(Path.Combine(sWeitere, "Notiz.txt"), "weitere Datei")
+        Dim sZiel As String = StandIn.NewFolder()
+        Dim sArchiv As String = Path.Combine(sZiel, "Sicherung.zip")
+        Dim oBackup As New WELROLOR.talvoFen.clsBackup(sZiel)
+        oBackup.Config.OnDisk = True
+        oBackup.Config.BackupPath = sArchiv
+        oBackup.Config.X5Catalogs.Add(1)
+        oBackup.Config.AddPrintserver(1, sBelege, True, True, True, True)
+        oBackup.Config.OtherFolders.Add(sWeitere)
+
+        oBackup.BackItUp()
+
+        Dim oInhalt As List(Of String) = New clsZip().Browse(sArchiv).Cast(Of String).OrderBy(Function(s) s, StringComparer.Ordinal).ToList()
+        Assert.Equal({"DBMuster GmbH.zip", "Muster GmbH.conf", "OF.zip", "PSMuster GmbH.zip", "of.conf"}, oInhalt)
+        Assert.True(oBackup.CheckBackupFile(sArchiv))
+        Dim oSatz As WELROLOR.talvoFen.clsSicherungsSatzConfig = Assert.Single(oBackup.GetConfigFromFile(StandIn.NewFolder()))
+        Assert.Equal(1, oSatz.MandantID)
+        Assert.Equal("Muster GmbH", oSatz.Mandantenname)
+        Assert.Equal("X5_Muster_" & Now.ToString("yyyyMMdd") & ".zip", oSatz.Backupname)
+        Assert.Equal("PSMuster GmbH.zip", oSatz.Printserver)
+        Assert.False(oSatz.OldArchive)
+        Assert.Equal(sWeitere, Assert.Single(oBackup.GetConfigOFFromFile(StandIn.NewFolder()).Rows.Cast(Of DataRow))("Directory"))
+    End Sub
+
+    <Theory>
+    <InlineData("", True, "Es wurde kein Speicherpfad angegeben!")>
+    <InlineData("Sicherung.zip", False, "Es wurde keine Art der Sicherung ausgewählt!")>
+    Public Sub BackupWithoutPathOrTargetFails(ByVal sPfad As String, ByVal blnDisk As Boolean, ByVal sFehler As String)
+        Dim oBackup As New WELROLOR.Backup.clsBackup(StandIn.NewFolder())
+        oBackup.Config.BackupPath = sPfad
+        oBackup.Config.OnDisk = blnDisk
+
+        Assert.Equal(sFehler, Assert.ThrowsAny(Of Exception)(Function() oBackup.BackItUp()).Message)
+    End Sub
+
+End Class
