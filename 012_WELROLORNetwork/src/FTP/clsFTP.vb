@@ -1352,7 +1352,7 @@ Namespace FTP
 
                 stream = response.GetResponseStream()
                 ftpPos = 140
-                sourceStream = New StreamReader(stream, Encoding.UTF7, False)
+                sourceStream = New StreamReader(stream, Encoding.UTF8, False)
 
                 line = ""
 
