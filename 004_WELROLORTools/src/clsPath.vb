@@ -64,7 +64,10 @@ Public Class clsPath
     <DescriptionAttribute("Erhalten des Ordners Gemeinsame Programmdateien")> _
     Public Shared ReadOnly Property GemeinsameProgrammdateien() As String
         Get
-            Return Environment.GetFolderPath(Environment.SpecialFolder.CommonProgramFiles)
+            ' Where the folder lookup has none (Mono), Windows' environment variable names the same folder.
+            Dim sPath As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonProgramFiles)
+            If sPath = "" Then sPath = Environment.GetEnvironmentVariable("CommonProgramFiles")
+            Return sPath
         End Get
     End Property
 

@@ -1,9 +1,9 @@
-Imports WELROLOR.talvoFen.clsBackup
+Imports WELROLOR.Backup.clsBackup
 Imports Microsoft.Win32
 Imports WELROLOR
-Imports WELROLOR.talvoFen
-Imports WELROLOR.Tools.FTP
-Imports WELROLOR.Tools.Zip.clsZip
+Imports WELROLOR.Backup
+Imports WELROLOR.Network.FTP
+Imports WELROLOR.Zip.clsZip
 
 ''' <summary>
 ''' Backup wizard. Each step's controls are designed on a page of the hidden TabControl1 and shown
@@ -542,6 +542,7 @@ Public Class frmBackup
             ' Optical page: no jump, 7 + 1 = 8.
             Case 7
                 'CD
+                moBackup.Config.CDRecorder = Me.cmbRecorder.SelectedIndex
                 CheckEingaben = True
             Case 8
                 'Zusammenfassung

@@ -1,4 +1,4 @@
-Imports WELROLOR.talvoFen
+Imports WELROLOR.Backup
 Public Class frmftpBrowser
     Private WithEvents mobackup As clsBackup
     Dim mstrFolder As String = "/"
@@ -55,7 +55,7 @@ Public Class frmftpBrowser
 
     Private Sub lstDirectorys_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstDirectorys.DoubleClick
         If Not lstDirectorys.SelectedItem Is Nothing Then
-            GetFolders(lstDirectorys.SelectedItem.text, mblnShowFiles)
+            GetFolders(txtPath.Text, mblnShowFiles)
         End If
     End Sub
     Private Sub lstDirectorys_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lstDirectorys.MouseDoubleClick

@@ -1,6 +1,6 @@
-Imports WELROLOR.talvoFen
+Imports WELROLOR.Backup
 Imports WELROLOR.Tools
-Imports WELROLOR.Tools.Zip
+Imports WELROLOR.Zip
 
 Module modMain
     Private WithEvents moBackup As clsBackup
@@ -75,7 +75,7 @@ Module modMain
 
         Try
             ofrmVerbose = New frmVerbose
-            moBackup = New WELROLOR.talvoFen.clsBackup(Windows.Forms.Application.StartupPath)
+            moBackup = New WELROLOR.Backup.clsBackup(Windows.Forms.Application.StartupPath)
             ofrmVerbose.Visible = True
 
             ' The value comes from a "config=" argument or, failing that, from a job file given on
@@ -144,9 +144,8 @@ Module modMain
 
 
                         ' Dots and colons from the current date and time are replaced because a
-                        ' colon is not allowed in a file name. Windows paths ignore case, so
-                        ' "Dasi" and "DaSi" name the same folder.
-                        sw = New IO.StreamWriter(tools.clsPath.WELROLORLog & "\DaSi\DatenruecksicherungLog_" & Date.Now.ToString.Replace(".", "_").Replace(":", "_") & ".txt")
+                        ' colon is not allowed in a file name.
+                        sw = New IO.StreamWriter(tools.clsPath.WELROLORLog & "\Dasi\DatenruecksicherungLog_" & Date.Now.ToString.Replace(".", "_").Replace(":", "_") & ".txt")
                         For Each strLine In ar
                             sw.WriteLine(strLine)
                         Next

@@ -1,0 +1,87 @@
+' The backup wizard (frmBackup) as modMain opens it, walked with the disk target. Needs MONO_IOMAP=all,
+' a display (xvfb-run) and the X5 stand-in (stubs/X5).
+Imports WELROLOR.Datensicherungsassistent
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class AssistentTests
+
+    Private ReadOnly mRoot As String = StandIn.X5Installation()
+
+    <Fact>
+    Public Sub WizardWalksTheDiskTargetAndSavesItsConfiguration()
+        Dim sWeitere As String = StandIn.NewFolder()
+        File.WriteAllText(Path.Combine(sWeitere, "Notiz.txt"), "weitere Datei")
+        Dim sZiel As String = StandIn.NewFolder()
+        Dim sArchiv As String = Path.Combine(sZiel, "Sicherung.zip")
+        Dim sKonfiguration As String = Path.Combine(sZiel, "Auftrag.buj")
+        Dim dStart As Date = Now
+        Dim sMeldung As String = ""
+
+        Using frm As New frmBackup, oBediener As New Bediener(
+            Function(f)
+                If TypeOf f Is brabeDex.frmError Then
+                    sMeldung = Bediener.Finde(Of TextBox)(f, "txtErr").Text
+                    Bediener.Klicke(f, DialogResult.Ignore, "Ignorieren")
+                    Return True
+                ElseIf f.GetType.Name = "DialogForm" Then
+                    Bediener.Dateiname(f, sKonfiguration)
+                    Return True
+                End If
+                Return False
+            End Function)
+            frm.Show()
+            Dim cmdWeiter As Button = Bediener.Finde(Of Button)(frm, "cmdWeiter")
+
+            ' 1: the clients of the X5 installation whose database is local.
+            cmdWeiter.PerformClick()
+            Dim oMandant As TreeNode = Assert.Single(Bediener.Finde(Of TreeView)(frm, "trView").Nodes.Cast(Of TreeNode))
+            Assert.Equal("Mandant: Muster GmbH", oMandant.Text)
+            Assert.Equal({"Datenbank", "X5 Dokumente"}, oMandant.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            oMandant.Checked = True
+            For Each n As TreeNode In oMandant.Nodes
+                n.Checked = True
+            Next
+
+            ' 2: the drives; the user opens folder after folder and ticks the extra one.
+            cmdWeiter.PerformClick()
+            Dim tvFolder As TreeView = Bediener.Finde(Of TreeView)(frm, "tvFolder")
+            Dim oKnoten As TreeNode = tvFolder.Nodes.Cast(Of TreeNode).First(Function(n) CStr(n.Tag) = "/")
+            For Each sTeil As String In sWeitere.Split({"/"c}, StringSplitOptions.RemoveEmptyEntries)
+                Bediener.KlickeKnoten(tvFolder, oKnoten)
+                oKnoten = oKnoten.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = sTeil)
+            Next
+            oKnoten.Checked = True
+
+            ' 3: target drive (preset), 4: archive path, 8: summary.
+            cmdWeiter.PerformClick()
+            Assert.True(Bediener.Finde(Of RadioButton)(frm, "rbLaufwerk").Checked)
+            cmdWeiter.PerformClick()
+            Bediener.Finde(Of TextBox)(frm, "txtPfad").Text = sArchiv
+            cmdWeiter.PerformClick()
+            Dim lstZusammenfassung As ListBox = Bediener.Finde(Of ListBox)(frm, "lstZusammenfassung")
+            Assert.Contains("Sichern auf Laufwerk", lstZusammenfassung.Items.Cast(Of String))
+            Assert.Contains("Sicherungspfad: " & sArchiv, lstZusammenfassung.Items.Cast(Of String))
+            Assert.Contains(" " & sWeitere, lstZusammenfassung.Items.Cast(Of String))
+
+            ' "Speichern" writes the configuration where the user tells it to.
+            Bediener.Finde(Of Button)(frm, "cmdSaveConfig").PerformClick()
+            Dim oKonfiguration As New WELROLOR.talvoFen.clsOption
+            Assert.True(oKonfiguration.LoadOptions(sKonfiguration))
+            Assert.True(oKonfiguration.OnDisk)
+            Assert.Equal(sArchiv, oKonfiguration.BackupPath)
+            Assert.Equal(1, CInt(Assert.Single(oKonfiguration.X5Catalogs)))
+            Assert.Equal(sWeitere, Assert.Single(oKonfiguration.OtherFolders))
+
+            ' 9: the backup starts and, without a licence, ends in the licence message; the log shows.
+            cmdWeiter.PerformClick()
+            Assert.True(Bediener.Warte(Function() Bediener.Finde(Of GroupBox)(frm, "gpLogfile").Visible))
+            Assert.False(oBediener.Abgelaufen)
+            Assert.Contains("nicht über die erforderliche Lizenz verfügen", sMeldung)
+            Assert.Contains(Bediener.Finde(Of ListBox)(frm, "lstLog").Items.Cast(Of String), Function(s) s.Contains("nicht über die erforderliche Lizenz verfügen"))
+            Assert.Contains(StandIn.Logs(dStart), Function(s) s.Contains("nicht über die erforderliche Lizenz verfügen"))
+            Assert.False(File.Exists(sArchiv))
+        End Using
+    End Sub
+
+End Class

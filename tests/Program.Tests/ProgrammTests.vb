@@ -1,0 +1,61 @@
+' The program as started: modMain's command line (a child process, as a user or a scheduled task
+' starts it) and the registry browser Form1 (/reg). Needs MONO_IOMAP=all and a display.
+Imports Microsoft.Win32
+Imports WELROLOR.Datensicherungsassistent
+
+Public Class ProgrammTests
+
+    Private ReadOnly mRoot As String = StandIn.X5Installation()
+
+    ''' <summary>Runs the program with the arguments; bounded wait, killed when it overruns.</summary>
+    Private Sub Starte(ByVal sArgumente As String)
+        Dim sProgramm As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WELROLORDatensicherungsassistent.exe")
+        Using p As Process = Process.Start(New ProcessStartInfo("mono", """" & sProgramm & """ " & sArgumente) With {.UseShellExecute = False})
+            Dim blnEnde As Boolean = p.WaitForExit(120000)
+            If Not blnEnde Then p.Kill()
+            Assert.True(blnEnde, "Das Programm hat sich nicht beendet.")
+        End Using
+    End Sub
+
+    ' config=<file> and a bare job file name both name the job of the unattended (/verbose) run.
+    <Theory>
+    <InlineData("/verbose config={0}")>
+    <InlineData("{0} /verbose")>
+    Public Sub UnattendedRunWithAJobFileWritesItsLog(ByVal sBefehl As String)
+        Dim sJob As String = Path.Combine(StandIn.NewFolder(), "Auftrag.buj")
+        Dim sArchiv As String = Path.Combine(StandIn.NewFolder(), "Sicherung.zip")
+        With New WELROLOR.Backup.clsBackup(StandIn.NewFolder()).Config
+            .OnDisk = True
+            .BackupPath = sArchiv
+            .X5Catalogs.Add(1)
+            Assert.True(.SaveOptions(Path.GetDirectoryName(sJob), "Auftrag.buj"))
+        End With
+        Dim dStart As Date = Now
+
+        Starte(String.Format(sBefehl, sJob))
+
+        Dim sLog As String = Assert.Single(StandIn.Logs(dStart))
+        Assert.Contains("Starte Backup von X5", sLog)
+        Assert.Contains("nicht über die erforderliche Lizenz verfügen", sLog)
+    End Sub
+
+    <Fact>
+    Public Sub RegistryBrowserListsTheHivesAndOpensAKey()
+        Using oKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\ProgramTests\Schluessel")
+            oKey.SetValue("Wert", "abc")
+        End Using
+        Using frm As New Form1
+            frm.Show()
+            Dim tv As TreeView = Bediener.Finde(Of TreeView)(frm, "tvRegistry")
+            Assert.Equal({"HKEY_CLASSES_ROOT", "HKEY_CURRENT_USER", "HKEY_LOCAL_MACHINE", "HKEY_USERS", "HKEY_CURRENT_CONFIG"}, tv.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            ' Mono's registry keeps key names in lower case; Windows compares them without case.
+            Dim oKnoten As TreeNode = tv.Nodes(1)
+            For Each sTeil As String In {"Software", "ProgramTests", "Schluessel"}
+                oKnoten = oKnoten.Nodes.Cast(Of TreeNode).First(Function(n) String.Equals(n.Text, sTeil, StringComparison.OrdinalIgnoreCase))
+                Bediener.KlickeKnoten(tv, oKnoten)
+            Next
+            Assert.Equal({"Wert abc"}, Bediener.Finde(Of ListView)(frm, "lstView").Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+        End Using
+    End Sub
+
+End Class
