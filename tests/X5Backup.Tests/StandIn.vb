@@ -1,12 +1,12 @@
 Imports Microsoft.Win32
 
 ''' <summary>
-''' Makes what the program finds on a Windows machine with X5 installed, for the tests here and for
-''' later test projects (001, 015, 007) to copy:
-''' Host() seeds Mono's registry (a temp folder as MONO_REGISTRY_PATH) with Windows' own
-''' "Common Documents" Shell Folder and creates that folder with its WELROLOR subfolder;
-''' X5Installation() writes a stand-in X5 installation (see stubs/X5/README.md) with the login
-''' sa / X5geheim and two clients, and points X5_STUB_DIR at it.
+''' Makes what the program finds on a Windows machine with X5 installed, for the test projects that
+''' link this file: Host() seeds Mono's registry (a temp folder as MONO_REGISTRY_PATH) with Windows'
+''' own "Common Documents" Shell Folder and creates that folder with its WELROLOR subfolder, and sets
+''' CommonProgramFiles and a fresh state file for stubs/net; X5Installation() writes a stand-in X5
+''' installation (see stubs/X5/README.md) with the login sa / X5geheim and two clients, and points
+''' X5_STUB_DIR at it. Child processes inherit all of it.
 ''' </summary>
 Public Module StandIn
 
@@ -22,6 +22,8 @@ Public Module StandIn
         If mHost Is Nothing Then
             Dim sTemp As String = NewFolder()
             Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(sTemp, "registry"))
+            Environment.SetEnvironmentVariable("CommonProgramFiles", Directory.CreateDirectory(Path.Combine(sTemp, "Common Files")).FullName)
+            Environment.SetEnvironmentVariable("NET_STUB_STATE", Path.Combine(sTemp, "net.state"))
             mHost = Path.Combine(sTemp, "Common Documents")
             Directory.CreateDirectory(Path.Combine(mHost, "WELROLOR"))
             Using oKey As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders")
@@ -32,7 +34,7 @@ Public Module StandIn
     End Function
 
     ''' <summary>A new installation: client 1 "Muster GmbH" (X5_Muster on the local server, documents
-    ''' folder Belege\Muster exists), client 2 "Filiale Nord" (X5_Nord on another server, its documents
+    ''' folder Belege\Muster holds one document), client 2 "Filiale Nord" (X5_Nord on another server, its documents
     ''' folder is missing). Returns the installation folder.</summary>
     Public Function X5Installation() As String
         Host()
@@ -41,6 +43,7 @@ Public Module StandIn
         Directory.CreateDirectory(sData)
         Directory.CreateDirectory(Path.Combine(sRoot, "MSSQL", "backup"))
         Directory.CreateDirectory(Path.Combine(sRoot, "Belege", "Muster"))
+        File.WriteAllText(Path.Combine(sRoot, "Belege", "Muster", "Rechnung 1.lst"), "Beleg")
         File.WriteAllText(Path.Combine(sData, "master.mdf"), "<Database />")
         WriteDatabase(Path.Combine(sData, "X5_Muster.mdf"), Path.Combine(sRoot, "Belege", "Muster"))
         WriteDatabase(Path.Combine(sData, "X5_Nord.mdf"), Path.Combine(sRoot, "Belege", "Nord"))
@@ -68,6 +71,13 @@ Public Module StandIn
         Dim sFolder As String = Path.Combine(Path.GetTempPath(), "X5Backup.Tests", Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(sFolder)
         Return sFolder
+    End Function
+
+    ''' <summary>The texts of the program's log files (modMain.WriteLog) written since the time.</summary>
+    Public Function Logs(ByVal dSeit As Date) As String()
+        Dim sDasi As String = Path.Combine(Host(), "WELROLOR", "Log", "Dasi")
+        If Not Directory.Exists(sDasi) Then Return New String() {}
+        Return Directory.GetFiles(sDasi).Where(Function(f) File.GetLastWriteTime(f) >= dSeit).Select(Function(f) File.ReadAllText(f)).ToArray()
     End Function
 
 End Module

@@ -1,0 +1,70 @@
+''' <summary>
+''' Edits the language file it was opened with through clsLanguageEditor; the grid shows the
+''' editor's current table, so edits in the grid go straight into it.
+''' </summary>
+Friend Class frmLanguageEditorlinux
+
+    Private WithEvents moEditor As clsLanguageEditor
+    Private mstrLanguagePath As String
+
+    Public Sub New(ByVal LanguagePath As String, ByVal standartPath As String)
+        InitializeComponent()
+        mstrLanguagePath = LanguagePath
+        moEditor = New clsLanguageEditor(LanguagePath, standartPath)
+    End Sub
+
+    Private Sub frmLanguageEditorlinux_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        moEditor.Readfile(mstrLanguagePath)
+    End Sub
+
+    Private Sub moEditor_LanguageHasChanged() Handles moEditor.LanguageHasChanged
+        ' Readfile and NewLanguageFile replace the table, so the grid is bound anew each time.
+        Me.dgvSprache.DataSource = Nothing
+        Me.dgvSprache.DataSource = moEditor.LanguageTable
+    End Sub
+
+    Private Sub btnNeu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNeu.Click
+        Try
+            moEditor.AddDatensatz()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            ' frmEingabe ends its dialog by hiding itself; Mono gives back the enabled state it took
+            ' from this form only when a dialog closes, so it is set again here.
+            Me.Enabled = True
+        End Try
+    End Sub
+
+    Private Sub btnKopieren_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnKopieren.Click
+        Try
+            moEditor.CopyGermanToClipboard()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+    Private Sub btnEinfuegen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEinfuegen.Click
+        Try
+            moEditor.CopyLanguagedFromClipboard()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+    Private Sub btnSpeichern_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSpeichern.Click
+        Try
+            ' Takes over a cell still being edited before the table is written.
+            Me.dgvSprache.EndEdit()
+            If Not Me.dgvSprache.DataSource Is Nothing Then
+                Me.BindingContext(Me.dgvSprache.DataSource).EndCurrentEdit()
+            End If
+            moEditor.SaveFile(mstrLanguagePath)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+    Private Sub btnSchliessen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSchliessen.Click
+        Me.Close()
+    End Sub
+End Class
