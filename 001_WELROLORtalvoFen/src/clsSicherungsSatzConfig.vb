@@ -1,4 +1,3 @@
-Imports System.IO
 
 ''' <summary>
 ''' Ein Sicherungssatz (ein Mandant) im Archiv; wird als &lt;Mandant&gt;.conf in das Archiv gelegt

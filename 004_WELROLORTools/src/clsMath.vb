@@ -1,4 +1,3 @@
-Imports System.ComponentModel
 
 ''' <summary>
 ''' Rechenhelfer: lesbare Größenangaben (z. B. "1,5 MB").

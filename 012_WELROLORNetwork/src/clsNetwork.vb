@@ -1,6 +1,3 @@
-Imports System.ComponentModel
-Imports System.Net
-Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' Rechnername, IP-Adressen, Freigaben und Netzlaufwerke dieses Rechners.

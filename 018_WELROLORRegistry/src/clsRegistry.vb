@@ -1,4 +1,3 @@
-Imports Microsoft.Win32
 
 ''' <summary>
 ''' Reads one registry key at a time: LoadKey opens it (by hive and path, or by the full path that

@@ -3,7 +3,6 @@
 '   X5.xml            logins of the server and the registered clients ("Mandanten")
 '   MSSQL\DATA\*.mdf  one file per database (tables of rows as XML); master.mdf is the master database
 ' It carries out the few statements the program issues on those files.
-Imports System.Xml.Linq
 
 Friend Module X5Server
 

@@ -1,6 +1,5 @@
 ' Stand-in for the X5 component LorveLio.clsMandantenDialog: selects, registers and restores X5 clients
 ' ("Mandanten"). The clients are the <Mandant> entries of X5.xml in the stand-in's folder (X5Server.vb).
-Imports System.Xml.Linq
 
 <ProgId("LorveLio.clsMandantenDialog")>
 Public Class clsMandantenDialog

@@ -1,4 +1,3 @@
-Imports Microsoft.Win32
 
 Public Class LizenzTests
     <Fact>

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports WELROLOR.Tools.Burner
 
 ' clsBurner driven as 015's clsBackup drives it, over the MCDBControl stand-in (recorders are folders

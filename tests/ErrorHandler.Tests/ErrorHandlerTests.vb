@@ -1,4 +1,3 @@
-Imports System.IO
 Imports brabeDex
 
 ' Needs a display (xvfb-run) and the report receiver (stubs/ReportReceiver) on 127.0.0.1:80 for faq.example,

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports WELROLOR.Language
 
 ' Forms need a display: run under xvfb-run, with MONO_IOMAP=all (clsLanguage joins paths with "\").

@@ -1,5 +1,3 @@
-Imports System.Net
-Imports System.Net.NetworkInformation
 
 ' The share/drive tests need stubs/net on PATH (the stand-in for Windows' net command).
 Public Class NetworkTests

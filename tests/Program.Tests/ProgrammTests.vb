@@ -1,6 +1,5 @@
 ' The program as started: modMain's command line (a child process, as a user or a scheduled task
 ' starts it) and the registry browser Form1 (/reg). Needs MONO_IOMAP=all and a display.
-Imports Microsoft.Win32
 Imports WELROLOR.Datensicherungsassistent
 
 Public Class ProgrammTests

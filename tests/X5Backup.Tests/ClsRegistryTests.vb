@@ -1,4 +1,3 @@
-Imports Microsoft.Win32
 Imports WELROLOR.Registry
 
 Public Class ClsRegistryTests

@@ -1,4 +1,3 @@
-Imports Microsoft.Win32
 
 ''' <summary>
 ''' Makes what the program finds on a Windows machine with X5 installed, for the test projects that
