@@ -22,8 +22,8 @@ Public Class frmGetUSB
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         Me.mstrUSBPath = Me.GetUSBPath()
         If Me.mstrUSBPath.Length Then
-            ' Hiding a modal form ends ShowDialog, which then returns the path.
-            Me.Visible = False
+            ' Closing the modal form ends ShowDialog, which then returns the path (Mono leaves the owner disabled when a modal form is only hidden).
+            Me.Close()
         End If
     End Sub
 

@@ -14,7 +14,7 @@ Public Class frmftpBrowser
 
                 mblnShowFiles = ShowFilesOnServer
                 GetFolders("/", mblnShowFiles)
-                ' Returns once cmdOK or cmdAbort hides the form.
+                ' Returns once cmdOK or cmdAbort closes the form (Mono leaves the owner disabled when a modal form is only hidden).
                 Me.ShowDialog([parent])
             End If
         Catch ex As Exception
@@ -100,14 +100,14 @@ Public Class frmftpBrowser
             MessageBox.Show("Sie müssen ein Ordner auswählen!" _
                                  , "FTP Ordner Einstellung")
         Else
-            Me.Visible = False
+            Me.Close()
         End If
 
     End Sub
 
     Private Sub cmdAbort_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAbort.Click
         mstrFolder = ""
-        Me.Visible = False
+        Me.Close()
     End Sub
 
     Private Sub DatensicherungEntfernenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DatensicherungEntfernenToolStripMenuItem.Click

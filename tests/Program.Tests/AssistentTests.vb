@@ -1,5 +1,5 @@
-' The backup wizard (frmBackup) as modMain opens it, walked with the disk target. Needs MONO_IOMAP=all,
-' a display (xvfb-run) and the X5 stand-in (stubs/X5).
+' The backup wizard (frmBackup) as modMain opens it, walked with the disk and the FTP target. Needs MONO_IOMAP=all,
+' a display (xvfb-run), the X5 stand-in (stubs/X5) and the FTP server of .ci/ftp/start.sh (user x5ftp).
 Imports WELROLOR.Datensicherungsassistent
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -81,6 +81,53 @@ Public Class AssistentTests
             Assert.Contains(Bediener.Finde(Of ListBox)(frm, "lstLog").Items.Cast(Of String), Function(s) s.Contains("nicht über die erforderliche Lizenz verfügen"))
             Assert.Contains(StandIn.Logs(dStart), Function(s) s.Contains("nicht über die erforderliche Lizenz verfügen"))
             Assert.False(File.Exists(sArchiv))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WizardWalksTheFtpTargetThroughTheFolderBrowser()
+        Dim sMeldung As String = ""
+        Using frm As New frmBackup, oBediener As New Bediener(
+            Function(f)
+                If TypeOf f Is brabeDex.frmError Then
+                    sMeldung = Bediener.Finde(Of TextBox)(f, "txtErr").Text
+                    Bediener.Klicke(f, DialogResult.Ignore, "Ignorieren")
+                    Return True
+                ElseIf TypeOf f Is frmftpBrowser Then
+                    ' The user opens users, then x5ftp, and presses OK.
+                    Bediener.Finde(Of ListBox)(f, "lstDirectorys").SelectedItem = "users"
+                    Bediener.Finde(Of ListBox)(f, "lstDirectorys").SelectedItem = "x5ftp"
+                    Bediener.Finde(Of Button)(f, "cmdOK").PerformClick()
+                    Return True
+                End If
+                Return False
+            End Function)
+            frm.Show()
+            Dim cmdWeiter As Button = Bediener.Finde(Of Button)(frm, "cmdWeiter")
+            cmdWeiter.PerformClick()
+            Bediener.Finde(Of TreeView)(frm, "trView").Nodes(0).Nodes(0).Checked = True
+            cmdWeiter.PerformClick()
+            cmdWeiter.PerformClick()
+            Bediener.Finde(Of RadioButton)(frm, "rbFTP").Checked = True
+
+            ' 5: server and login, "Verbindung prüfen", then the folder from the FTP browser.
+            cmdWeiter.PerformClick()
+            Bediener.Finde(Of TextBox)(frm, "txtFTPServer").Text = "127.0.0.1"
+            Bediener.Finde(Of TextBox)(frm, "txtFTPUser").Text = "x5ftp"
+            Bediener.Finde(Of TextBox)(frm, "txtFTPPW").Text = "x5ftp-Test1"
+            Bediener.Finde(Of Button)(frm, "cmdCheckFTP").PerformClick()
+            Bediener.Finde(Of Button)(frm, "cmdGetFTPFolders").PerformClick()
+            Assert.Equal("/users/x5ftp", Bediener.Finde(Of TextBox)(frm, "txtFTPPath").Text)
+
+            ' The wizard answers again after the browser: 8, the summary, and 9, the start.
+            cmdWeiter.PerformClick()
+            Dim lstZusammenfassung As ListBox = Bediener.Finde(Of ListBox)(frm, "lstZusammenfassung")
+            Assert.Contains("Sichern auf einem FTP Server", lstZusammenfassung.Items.Cast(Of String))
+            Assert.Contains("Sicherungspfad: /users/x5ftp", lstZusammenfassung.Items.Cast(Of String))
+            cmdWeiter.PerformClick()
+            Assert.True(Bediener.Warte(Function() Bediener.Finde(Of GroupBox)(frm, "gpLogfile").Visible))
+            Assert.False(oBediener.Abgelaufen)
+            Assert.Contains("nicht über die erforderliche Lizenz verfügen", sMeldung)
         End Using
     End Sub
 
