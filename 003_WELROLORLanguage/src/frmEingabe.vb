@@ -23,10 +23,10 @@ Friend Class frmEingabe
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         SaveEingabe()
-        ' Hiding the form ends ShowDialog. With the box checked, the form stays open for the next
-        ' entry.
+        ' Closing the form ends ShowDialog (Mono leaves the owner disabled when a modal form is only
+        ' hidden). With the box checked, the form stays open for the next entry.
         If Me.CheckBox1.Checked = False Then
-            Me.Visible = False
+            Me.Close()
         Else
             Me.txtlang.Text = ""
             Me.txtstandart.Text = ""
@@ -48,6 +48,6 @@ Friend Class frmEingabe
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         ' Discards only the current fields; rows already saved stay in Eingaben.
-        Me.Visible = False
+        Me.Close()
     End Sub
 End Class

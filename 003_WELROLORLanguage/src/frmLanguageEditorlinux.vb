@@ -28,10 +28,6 @@ Friend Class frmLanguageEditorlinux
             moEditor.AddDatensatz()
         Catch ex As Exception
             MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
-        Finally
-            ' frmEingabe ends its dialog by hiding itself; Mono gives back the enabled state it took
-            ' from this form only when a dialog closes, so it is set again here.
-            Me.Enabled = True
         End Try
     End Sub
 
