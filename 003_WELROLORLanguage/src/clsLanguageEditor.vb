@@ -99,7 +99,8 @@ Friend Class clsLanguageEditor
 
     Public Sub CopyLanguagedFromClipboard()
         Dim strNewText As String = ""
-        ' CChar keeps only the first character of the newline pair, the carriage return.
+        ' CChar keeps only the first character of the newline: the carriage return of Windows'
+        ' CR LF, or the line feed itself where the newline is LF alone (Mono).
         Dim chNewLine As Char = CChar(Environment.NewLine)
         Dim lngCounter As Integer
         Try
@@ -113,8 +114,9 @@ Friend Class clsLanguageEditor
                             Me.modtLanguage.Rows(lngCounter).Item(1) = strNewText.Split(chNewLine)(lngCounter).ToString.Replace("<newline>", Environment.NewLine)
                         Else
                             ' After splitting on CR, each later piece starts with the LF of the
-                            ' pair, and Substring(1) drops it: "a\r\nb" gives "a" and "\nb".
-                            Me.modtLanguage.Rows(lngCounter).Item(1) = strNewText.Split(chNewLine)(lngCounter).ToString.Replace("<newline>", Environment.NewLine).Substring(1)
+                            ' pair, which is dropped: "a\r\nb" gives "a" and "\nb". With LF alone
+                            ' nothing is left over to drop.
+                            Me.modtLanguage.Rows(lngCounter).Item(1) = strNewText.Split(chNewLine)(lngCounter).ToString.Replace("<newline>", Environment.NewLine).Substring(Environment.NewLine.Length - 1)
                         End If
                     Next
                 End If

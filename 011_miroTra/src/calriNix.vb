@@ -300,7 +300,9 @@ Public Class calriNix
     End Sub
 
     Private Sub UserControl2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-
+        ' Mono raises no Paint for this control while the group box covers it, so the first page
+        ' is loaded here as well.
+        Call Assistent_Paint(Me, Nothing)
     End Sub
 
     Private Sub UserControl2_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize

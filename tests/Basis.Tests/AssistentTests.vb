@@ -21,9 +21,12 @@ Public Class AssistentTests
             AddHandler assistent.CheckStep, Sub(iStep As Integer, ByRef abort As Boolean, way As calriNix.eChangedWay) abort = sperren
             frm.Show()
             Application.DoEvents()
+            Dim box As Control = assistent.Controls("gpAssist")
+            Assert.Equal("Schritt 0", box.Text)
+            Assert.NotNull(box.Controls("lbl0"))
+            Assert.Equal({0}, gemeldet)
 
             assistent.NextStep()
-            Dim box As Control = assistent.Controls("gpAssist")
             Assert.Equal("Schritt 1", box.Text)
             Assert.NotNull(box.Controls("lbl1"))
             Assert.Null(box.Controls("lbl0"))

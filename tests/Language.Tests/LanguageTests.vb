@@ -119,4 +119,29 @@ Public Class LanguageTests
         Assert.Equal("Neuer Knopf", odt.Select("Key='btnNeu'")(0)("realtext"))
     End Sub
 
+    <Fact>
+    Public Sub Einfuegen_PutsEachClipboardLineIntoItsRow()
+        WriteLng("english", "lblA", "Weiter", "lblB", "Ziel wählen", "lblC", "Beenden")
+        Dim file As String = Path.Combine(mstrFolder, "english.lng")
+        Dim lang As New clsLanguage(Nothing, "english", mstrFolder, mstrFolder)
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick,
+            Sub()
+                Dim editor As Form = OpenForm("frmLanguageEditorlinux")
+                If editor Is Nothing Then Exit Sub
+                tmr.Stop()
+                ' One translated line per row, joined as CopyGermanToClipboard joins them.
+                Clipboard.SetText(String.Join(Environment.NewLine, {"Continue", "Choose target", "Exit"}))
+                CType(editor.Controls.Find("btnEinfuegen", True)(0), Button).PerformClick()
+                Click(editor, "btnSpeichern")
+                Click(editor, "btnSchliessen")
+            End Sub
+        tmr.Start()
+        lang.ShowEdit(file)
+        tmr.Dispose()
+
+        Dim odt As DataTable = lang.OpenFile(file)
+        Assert.Equal({"Continue", "Choose target", "Exit"}, odt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("realtext"))))
+    End Sub
+
 End Class
