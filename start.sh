@@ -54,10 +54,10 @@ if [ "$(id -u)" = 0 ]; then
   "$ROOT/.ci/ftp/start.sh" || echo "FTP server not started (apt-get install -y vsftpd)" >&2
 fi
 
+# The caller's current folder stays, so a job file may be named relative to it.
 export MONO_IOMAP=all LANG=de_DE.UTF-8
-cd "$OUT"
 if [ -n "$DISPLAY" ]; then
-  exec mono WELROLORDatensicherungsassistent.exe "$@"
+  exec mono "$OUT/WELROLORDatensicherungsassistent.exe" "$@"
 else
-  exec xvfb-run -a mono WELROLORDatensicherungsassistent.exe "$@"
+  exec xvfb-run -a mono "$OUT/WELROLORDatensicherungsassistent.exe" "$@"
 fi

@@ -57,4 +57,18 @@ Public Class ProgrammTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RegistryBrowserEndsThroughItsMenu()
+        Using frm As New Form1, oBediener As New Bediener(
+            Function(f)
+                If Not TypeOf f Is Form1 Then Return False
+                Dim oDatei As ToolStripMenuItem = Bediener.Finde(Of MenuStrip)(f, "MenuStrip1").Items.OfType(Of ToolStripMenuItem).First(Function(m) m.Text = "Datei")
+                oDatei.DropDownItems.Cast(Of ToolStripItem).First(Function(m) m.Text = "Beenden").PerformClick()
+                Return True
+            End Function, 20)
+            frm.ShowDialog()
+            Assert.False(oBediener.Abgelaufen)
+        End Using
+    End Sub
+
 End Class
