@@ -32,6 +32,9 @@ Module modMain
 
 
             Windows.Forms.Application.EnableVisualStyles()
+            ' An exception that leaves an event handler is shown in the error dialog and the window
+            ' stays open, as Windows Forms lets the user go on after its exception dialog.
+            AddHandler Windows.Forms.Application.ThreadException, AddressOf Application_ThreadException
 
             ParseCommands()
 
@@ -68,6 +71,11 @@ Module modMain
             End If
         End Try
 
+    End Sub
+
+    Private Sub Application_ThreadException(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
+        Dim errHandler As New brabeDex.clsErrorHandler
+        errHandler.ShowError(Nothing, e.Exception, 0, 0, MsgBoxStyle.OkOnly)
     End Sub
 
     Private Sub VerboseBackup()

@@ -261,11 +261,4 @@ Public Class frmError
         Me.Refresh()
     End Sub
 
-    Private Sub frmError_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Closing is always cancelled and the form only hidden. Hiding still ends ShowDialog, but
-        ' the instance and its moErrorHandler event hookup stay alive.
-        e.Cancel = True
-        Me.Visible = False
-    End Sub
-
 End Class

@@ -1,5 +1,6 @@
-' The backup wizard (frmBackup) as modMain opens it, walked with the disk and the FTP target. Needs MONO_IOMAP=all,
-' a display (xvfb-run), the X5 stand-in (stubs/X5) and the FTP server of .ci/ftp/start.sh (user x5ftp).
+' The backup wizard (frmBackup) as modMain opens it, walked with the disk, FTP and vault targets. Needs
+' MONO_IOMAP=all, a display (xvfb-run), xdotool, the X5 stand-in (stubs/X5) and the FTP server of
+' .ci/ftp/start.sh (user x5ftp).
 Imports WELROLOR.Datensicherungsassistent
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -128,6 +129,59 @@ Public Class AssistentTests
             Assert.True(Bediener.Warte(Function() Bediener.Finde(Of GroupBox)(frm, "gpLogfile").Visible))
             Assert.False(oBediener.Abgelaufen)
             Assert.Contains("nicht über die erforderliche Lizenz verfügen", sMeldung)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WrongVaultPasswordIsShownAndTheWizardStaysOnItsStep()
+        Dim sMeldung As String = ""
+        Dim blnGeklickt As Boolean = False
+        Dim blnOffen As Boolean = False
+        Using oBediener As New Bediener(
+            Function(f)
+                If TypeOf f Is brabeDex.frmError Then
+                    sMeldung = Bediener.Finde(Of TextBox)(f, "txtErr").Text
+                    Bediener.Klicke(f, DialogResult.OK, "OK")
+                    Return True
+                ElseIf TypeOf f Is frmBackup AndAlso Not blnGeklickt Then
+                    ' 1: a client, 2: no folders, 3: the vault, 6: user and a wrong password.
+                    Dim cmdWeiter As Button = Bediener.Finde(Of Button)(f, "cmdWeiter")
+                    cmdWeiter.PerformClick()
+                    Bediener.Finde(Of TreeView)(f, "trView").Nodes(0).Nodes(0).Checked = True
+                    cmdWeiter.PerformClick()
+                    cmdWeiter.PerformClick()
+                    Bediener.Finde(Of RadioButton)(f, "rbWELROLOR").Checked = True
+                    cmdWeiter.PerformClick()
+                    Bediener.Finde(Of TextBox)(f, "txtWELROLORTresorBenutzer").Text = "x5ftp"
+                    Bediener.Finde(Of TextBox)(f, "txtWELROLORTresorPW").Text = "falsch"
+                    ' The user's click, through the message loop.
+                    Bediener.KlickeMaus(Bediener.Finde(Of Button)(f, "cmdCheckWELROLORTresor"))
+                    blnGeklickt = True
+                ElseIf TypeOf f Is frmBackup AndAlso sMeldung <> "" Then
+                    blnOffen = f.Enabled AndAlso Bediener.Finde(Of TextBox)(f, "txtWELROLORTresorPW").Visible
+                    f.Close()
+                    Return True
+                End If
+                Return False
+            End Function)
+            ' The wizard as modMain starts it.
+            GetType(frmBackup).Assembly.GetType("WELROLOR.Datensicherungsassistent.modMain").GetMethod("Main").Invoke(Nothing, Nothing)
+            Assert.False(oBediener.Abgelaufen)
+        End Using
+        Assert.Contains("Der angegebene Benutzername oder das Passwort konnte nicht verifiziert werden!", sMeldung)
+        Assert.True(blnOffen)
+    End Sub
+
+    <Fact>
+    Public Sub StateImagesOfTheTreesAreVisibleAndDiffer()
+        Using frm As New frmBackup
+            Dim Punkte As Func(Of Image, Integer()) = Function(i) Enumerable.Range(0, 256).Select(Function(k) CType(i, Bitmap).GetPixel(k Mod 16, k \ 16).ToArgb).ToArray()
+            Dim oBilder As ImageList = Bediener.Finde(Of TreeView)(frm, "trView").StateImageList
+            Dim aAus As Integer() = Punkte(oBilder.Images(0)), aAn As Integer() = Punkte(oBilder.Images(1))
+            Assert.Contains(aAus, Function(p) Color.FromArgb(p).A = 255 AndAlso p <> Color.White.ToArgb)
+            Assert.Contains(aAn, Function(p) Color.FromArgb(p).A = 255 AndAlso p <> Color.White.ToArgb)
+            Assert.NotEqual(aAus, aAn)
+            Assert.Same(oBilder, Bediener.Finde(Of TreeView)(frm, "tvFolder").StateImageList)
         End Using
     End Sub
 

@@ -62,6 +62,13 @@ Public Class Bediener
         b.PerformClick()
     End Sub
 
+    ''' <summary>A real mouse click (xdotool) in the middle of the control, which reaches it through the
+    ''' message loop as the user's click does.</summary>
+    Public Shared Sub KlickeMaus(ByVal c As Control)
+        Dim p As Point = c.PointToScreen(New Point(c.Width \ 2, c.Height \ 2))
+        Process.Start("xdotool", String.Format("mousemove {0} {1} click 1", p.X, p.Y)).WaitForExit()
+    End Sub
+
     ''' <summary>A mouse click on the node, as the tree's MouseUp handler receives it.</summary>
     Public Shared Sub KlickeKnoten(ByVal tv As TreeView, ByVal oKnoten As TreeNode)
         oKnoten.EnsureVisible()

@@ -90,6 +90,8 @@ Public Class RestoreTests
             Bediener.Finde(Of Button)(frm, "cmdWeiter").PerformClick()
 
             Assert.Contains("Die Anmeldung am Datenbankserver 'localhost' ist fehlgeschlagen.", mMeldung)
+            ' Closed, the error dialog gives the restore back its input.
+            Assert.True(frm.Enabled)
             Assert.True(Bediener.Finde(Of GroupBox)(frm, "gpServer").Visible)
         End Using
     End Sub
