@@ -32,11 +32,11 @@ export X5_STUB_DIR="$STATE/X5"
 if [ ! -f "$X5_STUB_DIR/X5.xml" ]; then
   mkdir -p "$X5_STUB_DIR/MSSQL/DATA" "$X5_STUB_DIR/MSSQL/backup" "$X5_STUB_DIR/Belege/Muster"
   echo '<Database />' > "$X5_STUB_DIR/MSSQL/DATA/master.mdf"
-  echo "<Database><Table Name=\"Mandanten\"><Row Objektpfad01=\"$X5_STUB_DIR/Belege/Muster\" /></Table></Database>" > "$X5_STUB_DIR/MSSQL/DATA/X5_Muster.mdf"
+  echo "<Database><Table Name=\"Mandanten\"><Row Objektpfad01=\"$X5_STUB_DIR/Belege/Muster\" /></Table></Database>" > "$X5_STUB_DIR/MSSQL/DATA/X5_Muster GmbH.mdf"
   cat > "$X5_STUB_DIR/X5.xml" <<XML
 <X5 BackupPath="">
   <Login User="sa" Password="X5geheim" />
-  <Mandant App="PP32" ID="1" MandantenName="Muster GmbH" DBName="X5_Muster" DBServerName="localhost\SQLEXPRESS" DBUser="sa" DBPassword="X5geheim" DBPath="$X5_STUB_DIR/MSSQL/DATA/X5_Muster.mdf" />
+  <Mandant App="PP32" ID="1" MandantenName="Muster GmbH" DBName="X5_Muster GmbH" DBServerName="localhost\SQLEXPRESS" DBUser="sa" DBPassword="X5geheim" DBPath="$X5_STUB_DIR/MSSQL/DATA/X5_Muster GmbH.mdf" />
 </X5>
 XML
 fi

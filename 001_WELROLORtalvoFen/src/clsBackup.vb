@@ -482,8 +482,8 @@ Public Class clsBackup
                         End If
 
 
-                        If System.IO.File.Exists(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\of.zip") Then
-                            ozip.ZipFile = WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\of.zip"
+                        If System.IO.File.Exists(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\OF.zip") Then
+                            ozip.ZipFile = WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\OF.zip"
 
                             RaiseEvent Progress(20, 100, "Wiederherstellungsvorgang 'weitere Dateien'")
                             AddLog(" Wiederherstellungsvorgang 'weitere Dateien'")

@@ -53,7 +53,10 @@ Public Class clsNetwork
     Public Shared Sub ShareFolder(ByVal path As String, ByVal name As String, Optional ByVal remark As String = "")
         Dim strOut As String = ""
         If RunNet("share " & name & "=" & Q(path) & If(remark = "", "", " /remark:" & Q(remark)), strOut) <> 0 Then
-            Throw New Exception("net share " & name & ": " & strOut)
+            ' Eine Freigabe, die schon genau so besteht (Name und Pfad), ist erledigt.
+            If Not GetShared("").Rows.Cast(Of DataRow).Any(Function(r) String.Equals(CStr(r("Name")), name, StringComparison.OrdinalIgnoreCase) AndAlso CStr(r("Path")) = path) Then
+                Throw New Exception("net share " & name & ": " & strOut)
+            End If
         End If
     End Sub
 
@@ -66,7 +69,14 @@ Public Class clsNetwork
     <Description("Verbindet einen Laufwerksbuchstaben mit einer Freigabe")>
     Public Shared Sub MapNetworkDevice(ByVal letter As String, ByVal unc As String)
         Dim strOut As String = ""
-        If RunNet("use " & letter.TrimEnd(":"c, "\"c) & ": " & Q(unc), strOut) <> 0 Then Throw New Exception("net use " & letter & ": " & strOut)
+        If RunNet("use " & letter.TrimEnd(":"c, "\"c) & ": " & Q(unc), strOut) <> 0 Then
+            ' Ist der Buchstabe schon genau mit dieser Freigabe verbunden (net use listet es), ist das erledigt.
+            Dim strList As String = ""
+            RunNet("use", strList)
+            If Not Regex.IsMatch(strList, "(^|\s)" & Regex.Escape(letter.TrimEnd(":"c, "\"c) & ":") & "\s+" & Regex.Escape(unc) & "(\s|$)", RegexOptions.IgnoreCase Or RegexOptions.Multiline) Then
+                Throw New Exception("net use " & letter & ": " & strOut)
+            End If
+        End If
     End Sub
 
     ''' <summary>

@@ -651,8 +651,8 @@ Public Class clsBackup
                                 AddLog("Konnte die zusätzlichen (weiteren) Dateien nicht dekomprimieren.")
                             End If
 
-                            If IO.File.Exists(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\of.zip") Then
-                                oZip.ZipFile = WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\of.zip"
+                            If IO.File.Exists(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\OF.zip") Then
+                                oZip.ZipFile = WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\OF.zip"
                                 RaiseEvent Progress(20, 100, "Wiederherstellungsvorgang 'weitere Dateien'")
                                 AddLog(" Wiederherstellungsvorgang 'weitere Dateien'")
                                 If moConfig.OtherFolders.Count <> 0 Then

@@ -84,7 +84,7 @@ Public Class BackupTests
         Dim oSatz As WELROLOR.talvoFen.clsSicherungsSatzConfig = Assert.Single(oBackup.GetConfigFromFile(StandIn.NewFolder()))
         Assert.Equal(1, oSatz.MandantID)
         Assert.Equal("Muster GmbH", oSatz.Mandantenname)
-        Assert.Equal("X5_Muster_" & Now.ToString("yyyyMMdd") & ".zip", oSatz.Backupname)
+        Assert.Equal("X5_Muster GmbH_" & Now.ToString("yyyyMMdd") & ".zip", oSatz.Backupname)
         Assert.Equal("PSMuster GmbH.zip", oSatz.Printserver)
         Assert.False(oSatz.OldArchive)
         Assert.Equal(sWeitere, Assert.Single(oBackup.GetConfigOFFromFile(StandIn.NewFolder()).Rows.Cast(Of DataRow))("Directory"))

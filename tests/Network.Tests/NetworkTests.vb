@@ -25,6 +25,12 @@ Public Class NetworkTests
         clsNetwork.MapNetworkDevice("X", "\\" & host & "\X5database")
         Assert.Contains("use" & vbTab & "X:" & vbTab & "\\" & host & "\X5database", File.ReadAllText(state))
 
+        ' What already stands exactly as asked is done; anything else still fails.
+        clsNetwork.ShareFolder(folder, "x5database")
+        Assert.ThrowsAny(Of Exception)(Sub() clsNetwork.ShareFolder(Path.GetTempPath, "X5Database"))
+        clsNetwork.MapNetworkDevice("X:", "\\" & host & "\X5database")
+        Assert.ThrowsAny(Of Exception)(Sub() clsNetwork.MapNetworkDevice("X", "\\" & host & "\Andere"))
+
         clsNetwork.DeleteShare("X5Database")
         Assert.Empty(clsNetwork.GetShared(host).Select("Name LIKE 'X5database'"))
     End Sub

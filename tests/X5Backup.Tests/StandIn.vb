@@ -32,8 +32,9 @@ Public Module StandIn
         Return mHost
     End Function
 
-    ''' <summary>A new installation: client 1 "Muster GmbH" (X5_Muster on the local server, documents
-    ''' folder Belege\Muster holds one document), client 2 "Filiale Nord" (X5_Nord on another server, its documents
+    ''' <summary>A new installation, databases named "X5_" and the client's name as X5 names them:
+    ''' client 1 "Muster GmbH" (X5_Muster GmbH on the local server, documents folder Belege\Muster
+    ''' holds one document), client 2 "Filiale Nord" (X5_Filiale Nord on another server, its documents
     ''' folder is missing). Returns the installation folder.</summary>
     Public Function X5Installation() As String
         Host()
@@ -44,12 +45,12 @@ Public Module StandIn
         Directory.CreateDirectory(Path.Combine(sRoot, "Belege", "Muster"))
         File.WriteAllText(Path.Combine(sRoot, "Belege", "Muster", "Rechnung 1.lst"), "Beleg")
         File.WriteAllText(Path.Combine(sData, "master.mdf"), "<Database />")
-        WriteDatabase(Path.Combine(sData, "X5_Muster.mdf"), Path.Combine(sRoot, "Belege", "Muster"))
-        WriteDatabase(Path.Combine(sData, "X5_Nord.mdf"), Path.Combine(sRoot, "Belege", "Nord"))
+        WriteDatabase(Path.Combine(sData, "X5_Muster GmbH.mdf"), Path.Combine(sRoot, "Belege", "Muster"))
+        WriteDatabase(Path.Combine(sData, "X5_Filiale Nord.mdf"), Path.Combine(sRoot, "Belege", "Nord"))
         Dim oState As New XElement("X5",
             New XElement("Login", New XAttribute("User", Login), New XAttribute("Password", Passwort)),
-            Mandant(1, "Muster GmbH", "X5_Muster", LocalServer, sData),
-            Mandant(2, "Filiale Nord", "X5_Nord", RemoteServer, sData))
+            Mandant(1, "Muster GmbH", "X5_Muster GmbH", LocalServer, sData),
+            Mandant(2, "Filiale Nord", "X5_Filiale Nord", RemoteServer, sData))
         oState.Save(Path.Combine(sRoot, "X5.xml"))
         Environment.SetEnvironmentVariable("X5_STUB_DIR", sRoot)
         Return sRoot

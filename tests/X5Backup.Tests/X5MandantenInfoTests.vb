@@ -12,7 +12,7 @@ Public Class X5MandantenInfoTests
 
         Assert.Equal(2, oRows.Count)
         Assert.Equal("Muster GmbH", oRows(0)("Mandantenname"))
-        Assert.Equal("X5_Muster", oRows(0)("catalog"))
+        Assert.Equal("X5_Muster GmbH", oRows(0)("catalog"))
         Assert.Equal(Path.Combine(mRoot, "Belege", "Muster"), oRows(0)("PrintserverPath"))
         Assert.True(CBool(oRows(0)("PrintserverReachable")))
         Assert.True(CBool(oRows(0)("DBServerIsLocal")))
@@ -26,7 +26,7 @@ Public Class X5MandantenInfoTests
         Dim sZiel As String = StandIn.NewFolder()
 
         Assert.True(clsX5MandantenInfo.SaveX5DB(1, sZiel))
-        Assert.Single(Directory.GetFiles(sZiel, "X5_Muster_" & Now.ToString("yyyyMMdd") & ".bak"))
+        Assert.Single(Directory.GetFiles(sZiel, "X5_Muster GmbH_" & Now.ToString("yyyyMMdd") & ".bak"))
     End Sub
 
     <Fact>
