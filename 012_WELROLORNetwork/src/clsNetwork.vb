@@ -69,11 +69,12 @@ Public Class clsNetwork
     <Description("Verbindet einen Laufwerksbuchstaben mit einer Freigabe")>
     Public Shared Sub MapNetworkDevice(ByVal letter As String, ByVal unc As String)
         Dim strOut As String = ""
-        If RunNet("use " & letter.TrimEnd(":"c, "\"c) & ": " & Q(unc), strOut) <> 0 Then
+        Dim strDevice As String = letter.TrimEnd(":"c, "\"c) & ":"
+        If RunNet("use " & strDevice & " " & Q(unc), strOut) <> 0 Then
             ' Ist der Buchstabe schon genau mit dieser Freigabe verbunden (net use listet es), ist das erledigt.
             Dim strList As String = ""
             RunNet("use", strList)
-            If Not Regex.IsMatch(strList, "(^|\s)" & Regex.Escape(letter.TrimEnd(":"c, "\"c) & ":") & "\s+" & Regex.Escape(unc) & "(\s|$)", RegexOptions.IgnoreCase Or RegexOptions.Multiline) Then
+            If Not Regex.IsMatch(strList, "(^|\s)" & Regex.Escape(strDevice) & "\s+" & Regex.Escape(unc) & "(\s|$)", RegexOptions.IgnoreCase Or RegexOptions.Multiline) Then
                 Throw New Exception("net use " & letter & ": " & strOut)
             End If
         End If
