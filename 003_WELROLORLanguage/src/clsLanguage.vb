@@ -77,7 +77,7 @@ Public Class clsLanguage
                 If Not Form Is Nothing Then
                     ' Form is an Object, so Text and Controls are resolved at run time; any object
                     ' passed must provide both.
-                    Form.text = Translatetext(Form.text)
+                    Form.text = GetTextFromVar(Form.text, Revert)
                     Dim control As Control
                     For Each control In Form.Controls
                         TranslateControl(control, Revert, IgnoreText)

@@ -42,6 +42,7 @@ Public Class LanguageTests
             Assert.Equal("Hallo Welt", lbl.Text)
             Assert.Equal("Übernehmen", btn.Text)
             lang.translateWindow(, True)
+            Assert.Equal("frmTitel", frm.Text)
             Assert.Equal("lblHallo", lbl.Text)
             Assert.Equal("btnOk", btn.Text)
         End Using
@@ -49,8 +50,8 @@ Public Class LanguageTests
 
     <Fact>
     Public Sub ChangeLanguage_SwitchesAndRaisesLanguageChanged()
-        WriteLng("German", "lblHallo", "Hallo Welt", "btnOk", "Übernehmen")
-        WriteLng("English", "lblHallo", "Hello world", "btnOk", "Apply")
+        WriteLng("German", "lblHallo", "Hallo Welt", "btnOk", "Übernehmen", "frmTitel", "Titel")
+        WriteLng("English", "lblHallo", "Hello world", "btnOk", "Apply", "frmTitel", "Title")
         Dim lbl As Label = Nothing, btn As Button = Nothing
         Using frm As Form = NewForm(lbl, btn)
             Dim lang As New clsLanguage(frm, "German", mstrFolder, "")
@@ -58,6 +59,7 @@ Public Class LanguageTests
             AddHandler lang.LanguageChanged, Sub(neu, alt) raised = neu & "<" & alt
             lang.translateWindow()
             lang.ChangeLanguage("English")
+            Assert.Equal("Title", frm.Text)
             Assert.Equal("Hello world", lbl.Text)
             Assert.Equal("Apply", btn.Text)
             Assert.Equal("English", lang.Language)
