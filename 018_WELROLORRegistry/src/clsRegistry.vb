@@ -86,7 +86,12 @@ Public Class clsRegistry
     Public ReadOnly Property Value(ByVal ValueName As String) As Object
         Get
             If mKey Is Nothing Then Return Nothing
-            Return mKey.GetValue(ValueName)
+            Dim oValue As Object = mKey.GetValue(ValueName)
+            ' Callers show the value as text: a multi-string value as its strings on one line, a binary
+            ' value as hex digits.
+            If TypeOf oValue Is String() Then Return String.Join(" ", CType(oValue, String()))
+            If TypeOf oValue Is Byte() Then Return BitConverter.ToString(CType(oValue, Byte())).Replace("-", " ")
+            Return oValue
         End Get
     End Property
 

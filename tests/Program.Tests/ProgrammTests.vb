@@ -42,6 +42,7 @@ Public Class ProgrammTests
     Public Sub RegistryBrowserListsTheHivesAndOpensAKey()
         Using oKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\ProgramTests\Schluessel")
             oKey.SetValue("Wert", "abc")
+            oKey.SetValue("Mandanten", {"Muster GmbH", "Filiale Nord"})
         End Using
         Using frm As New Form1
             frm.Show()
@@ -53,7 +54,7 @@ Public Class ProgrammTests
                 oKnoten = oKnoten.Nodes.Cast(Of TreeNode).First(Function(n) String.Equals(n.Text, sTeil, StringComparison.OrdinalIgnoreCase))
                 Bediener.KlickeKnoten(tv, oKnoten)
             Next
-            Assert.Equal({"Wert abc"}, Bediener.Finde(Of ListView)(frm, "lstView").Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.Equal({"Mandanten Muster GmbH Filiale Nord", "Wert abc"}, Bediener.Finde(Of ListView)(frm, "lstView").Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(s) s))
         End Using
     End Sub
 
