@@ -110,9 +110,7 @@ Public Class clsLanguage
             End If
             ' With either language empty nothing is translated or loaded.
             If FromLanguage.Length <> 0 AndAlso toLanguage.Length <> 0 Then
-                ' The current table is kept aside; the FromLanguage file is used only for the
-                ' revert pass and then dropped.
-                Dim vorher As DataTable = odtLanguage
+                ' The FromLanguage file is used only for the revert pass and then dropped.
                 If mstrLanguageFolder.Length <> 0 Then
                     path = Me.mstrLanguageFolder
                 End If
@@ -125,9 +123,8 @@ Public Class clsLanguage
                         Next
                     End If
                 End If
-                odtLanguage = vorher
-                ' The toLanguage file is read only when no table was cached before; a cached table
-                ' is used as it is.
+                odtLanguage = Nothing
+                ' The toLanguage file is read and stays cached, as the window now shows it.
                 If odtLanguage Is Nothing Then
                     If mstrLanguageFolder.Length <> 0 Then
                         path = Me.mstrLanguageFolder
@@ -204,7 +201,10 @@ Public Class clsLanguage
                 CType(control, CheckBox).Text = GetTextFromVar(CType(control, CheckBox).Text, Revert)
             ElseIf TypeOf control Is ComboBox Then
                 For i As Integer = 0 To CType(control, ComboBox).Items.Count - 1
-                    CType(control, ComboBox).Items(i) = GetTextFromVar(CType(CType(control, ComboBox).Items(i), String), Revert)
+                    ' Only string items are translated; other item objects are left as they are.
+                    If TypeOf CType(control, ComboBox).Items(i) Is String Then
+                        CType(control, ComboBox).Items(i) = GetTextFromVar(CType(CType(control, ComboBox).Items(i), String), Revert)
+                    End If
                 Next
             ElseIf TypeOf control Is Label Then
                 CType(control, Label).Text = GetTextFromVar(CType(control, Label).Text, Revert)
@@ -280,6 +280,7 @@ Public Class clsLanguage
                     TranslateControl(Node, Revert, ignoreText)
                 Next
             ElseIf TypeOf control Is TreeNode Then
+                CType(control, TreeNode).Text = GetTextFromVar(CType(control, TreeNode).Text, Revert)
                 For Each Node In CType(control, TreeNode).Nodes
                     TranslateControl(Node, Revert, ignoreText)
                 Next

@@ -77,9 +77,8 @@ Friend Class clsLanguageEditor
         Dim strNewtext As String
         Try
             strNewtext = ""
-            ' Reads from the file last loaded, not from memory. Readfile also replaces the current
-            ' table, so rows added since the last save are dropped.
-            For Each orow As DataRow In Me.Readfile(mstrSaveFile).Rows
+            ' Reads the table in memory, so rows added or changed since the last save are copied too.
+            For Each orow As DataRow In Me.LanguageTable.Rows
                 If orow(1).ToString.Length <> 0 Then
                     ' Only texts starting with "%" have their line breaks turned into "<newline>",
                     ' so each such text stays on one clipboard line.
@@ -105,6 +104,8 @@ Friend Class clsLanguageEditor
         Dim lngCounter As Integer
         Try
             strNewText = Clipboard.GetText()
+            ' CopyGermanToClipboard ends every line with a newline; the last one starts no row.
+            If strNewText.EndsWith(Environment.NewLine) Then strNewText = strNewText.Substring(0, strNewText.Length - Environment.NewLine.Length)
             If Not Me.modtLanguage Is Nothing Then
                 ' The translation is applied only when the clipboard splits into exactly as many
                 ' pieces as there are rows. Otherwise nothing changes, but the event still fires.
@@ -128,8 +129,7 @@ Friend Class clsLanguageEditor
     End Sub
 
     ''' <summary>
-    ''' Errors are caught without rethrow. The caller then gets an empty table, which still becomes
-    ''' the current one.
+    ''' Errors are passed on to the caller, after an empty table has become the current one.
     ''' </summary>
     Public Function Readfile(ByVal str As String) As DataTable
         Dim odt As New DataTable
@@ -148,8 +148,7 @@ Friend Class clsLanguageEditor
                 ' Cuts off the four-character extension: "german.lng" gives the table name
                 ' "german". SaveFile uses the same rule.
                 odt.TableName = fi.Name.Substring(0, fi.Name.Length - 4)
-                ' Kept as the source for CopyGermanToClipboard. After a fallback it holds the path
-                ' in the standard folder.
+                ' The file last read. After a fallback it holds the path in the standard folder.
                 Me.mstrSaveFile = fi.FullName
             Else
                 ' Fallback order: the same file name in the standard folder, which is then copied
@@ -174,6 +173,7 @@ Friend Class clsLanguageEditor
                 End If
             End If
         Catch ex As Exception
+            Throw ex
         Finally
             If odt Is Nothing Then
                 odt = New DataTable

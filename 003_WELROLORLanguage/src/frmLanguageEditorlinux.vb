@@ -14,7 +14,13 @@ Friend Class frmLanguageEditorlinux
     End Sub
 
     Private Sub frmLanguageEditorlinux_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        moEditor.Readfile(mstrLanguagePath)
+        Try
+            moEditor.Readfile(mstrLanguagePath)
+        Catch ex As Exception
+            ' Without a language table there is nothing to edit, and a save would empty the file.
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.Close()
+        End Try
     End Sub
 
     Private Sub moEditor_LanguageHasChanged() Handles moEditor.LanguageHasChanged

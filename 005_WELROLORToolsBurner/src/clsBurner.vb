@@ -19,7 +19,7 @@ Public Class clsBurner
     '=====          Declaration of Events for this class
     Public Event Progressing(ByVal Percent As Double, ByVal State As Integer, ByVal txt As String, ByRef abort As Boolean)
     Public Event StartProgress()
-    Public Event EndProgress(ByVal failed As Boolean, ByVal ErrMsg As String, ByVal ErrNr As Long)
+    Public Event EndProgress(ByVal succeeded As Boolean, ByVal ErrMsg As String, ByVal ErrNr As Long)
     '===============================================================================
     '=====          Declaration of variables and objects
     Private marLog As ArrayList
@@ -483,10 +483,10 @@ Public Class clsBurner
         Try
             ' Wähle Laufwert 
             moBurner.SelectDevice(mintRecorder)
-            ' Prüfe ob eine Disc eingelegt ist
-            If moBurner.DiscIs Then
+            ' Prüfe ob eine Disc eingelegt ist; ein ISO Image braucht keine
+            If mblnISO OrElse moBurner.DiscIs Then
                 ' Prüfe ob genügend Speicher auf dem zu brennendem Medium ist
-                If CType(mlngFilesLentgh, Double) <= (CType(moBurner.FreeBlocksOnDisc, Double) * 2048) Then
+                If mblnISO OrElse CType(mlngFilesLentgh, Double) <= (CType(moBurner.FreeBlocksOnDisc, Double) * 2048) Then
                     AddLog("Benötigter Speicher: " & GetReadableSize(mlngFilesLentgh, 1024))
                     AddLog("Freier Speicher:" & GetReadableSize((CType(moBurner.FreeBlocksOnDisc, Double) * 2048), 1024))
                     ok = True
@@ -510,12 +510,15 @@ Public Class clsBurner
                         If mblnISO Then
                             If mstrISOFileName.Length Then
                                 ' An image is written only when the target file does not exist yet
-                                ' and its folder does. An existing file or an empty name throws
-                                ' instead.
+                                ' and its folder does. An existing file, a missing folder or an
+                                ' empty name throws instead.
                                 If Not System.IO.File.Exists(mstrISOFileName) Then
                                     Dim fi As New System.IO.FileInfo(mstrISOFileName)
                                     If fi.Directory.Exists Then
                                         moBurner.BurnISOImage(mstrISOFileName)
+                                    Else
+                                        AddLog("101560000016")
+                                        Throw New Exception("Der Ordner der ISO Datei existiert nicht.", New Exception("101560000016"))
                                     End If
                                 Else
                                     AddLog("101560000014")
@@ -593,21 +596,23 @@ Public Class clsBurner
                         Addfiles = True
                     Else
                         AddLog("101560000002")
-                        ' Either way the Catch below handles this, so Addfiles returns False
-                        ' whenever there is nothing to queue.
-                        If Not mblnShowError Then
+                        ' With ShowError on, the Catch below passes this on to Burn; otherwise
+                        ' Addfiles returns False whenever there is nothing to queue.
+                        If mblnShowError Then
                             Throw New Exception("Keine Dateien zum Kopieren angegeben!", New Exception("101560000001"))
                         End If
                     End If
                 Else
                     AddLog("101560000002")
-                    If Not mblnShowError Then
+                    If mblnShowError Then
                         Throw New Exception("Keine Dateien zum Kopieren angegeben!", New Exception("101560000001"))
                     End If
                 End If
             End If
 
         Catch ex As Exception
+            ' Burn logs and throws what is passed on.
+            If mblnShowError Then Throw ex
             AddLog("ERR: " & ex.Message)
             AddLog(" " & ex.StackTrace)
         End Try
@@ -637,12 +642,10 @@ Public Class clsBurner
         ' Wenn die Geschwindigkeit noch nicht ermittelt heisst dass das Gerät
         ' verwendet wird schreibe einen Enturator in die liste
         If mintAktSpeed = 0 Then
-            ' Each pass sets read and write speed to j * DivHelp, counting down to 1. CShort
-            ' throws OverflowException once that product exceeds 32767, for example j = 24 with
-            ' DivHelp 1385, and GetDriveSpeed has no handler for it.
+            ' Each pass sets read and write speed to j * DivHelp, counting down to 1.
             For j As Integer = intBrennFaktor + 1 To 1 Step -1
                 ' Setze die Geschwindigkeit nach unten
-                moBurner.DeviceSpeed(CShort(j * DivHelp), CShort(j * DivHelp))
+                moBurner.DeviceSpeed(CInt(j * DivHelp), CInt(j * DivHelp))
             Next
             ' The speed the drive actually accepted after the downward loop is read back and
             ' stored as a factor, using the same divisor.
@@ -718,11 +721,11 @@ Public Class clsBurner
             ElseIf state = CS_CLOSINGTRACK Then
                 mintAktuaState = CS_CLOSINGTRACK
                 ' Progress here is the device buffer fill in percent.
-                RaiseEvent Progressing((moBurner.DeviceBufferPosition * 100) / moBurner.DeviceBufferSize, mintAktuaState, "Beende Track", False)
+                RaiseEvent Progressing((moBurner.DeviceBufferPosition * 100) / moBurner.DeviceBufferSize, mintAktuaState, "Beende Track", mblnAbort)
                 ' prüfe auf Vorbereitunbgen
             ElseIf state = CS_PREPARING Then
                 mintAktuaState = CS_PREPARING
-                RaiseEvent Progressing(0, mintAktuaState, "Initialisiere Brennvorgang...", False)
+                RaiseEvent Progressing(0, mintAktuaState, "Initialisiere Brennvorgang...", mblnAbort)
                 ' Prüfe auf Abbruchvorgang
             ElseIf state = CS_ABORTING Then
                 mintAktuaState = CS_ABORTING
@@ -733,14 +736,14 @@ Public Class clsBurner
                 RaiseEvent Progressing(0, mintAktuaState, "Abbrechen, bitte warten...", False)
             ElseIf state = CS_GEN_SM_REFERENCES Then
                 mintAktuaState = CS_GEN_SM_REFERENCES
-                RaiseEvent Progressing(CType(((moBurner.SmartReferencesProgress * 100) / moBurner.SmartReferencesSize), Double), mintAktuaState, "setze Referenzen...", False)
+                RaiseEvent Progressing(CType(((moBurner.SmartReferencesProgress * 100) / moBurner.SmartReferencesSize), Double), mintAktuaState, "setze Referenzen...", mblnAbort)
             ElseIf state = CS_WRITING Then
                 mintAktuaState = CS_WRITING
                 ' For example, 500 blocks written of an ImageSize of 2000 reports 25.
-                RaiseEvent Progressing(CType(((moBurner.BlocksWritten * 100) / moBurner.ImageSize), Double), mintAktuaState, "kopiere Daten...", False)
+                RaiseEvent Progressing(CType(((moBurner.BlocksWritten * 100) / moBurner.ImageSize), Double), mintAktuaState, "kopiere Daten...", mblnAbort)
             ElseIf state = CS_VERIFYING Then
                 mintAktuaState = CS_VERIFYING
-                RaiseEvent Progressing(CType((moBurner.VerifyProgress * 100) / moBurner.VerifyDataSize, Double), mintAktuaState, "prüfe Daten...", False)
+                RaiseEvent Progressing(CType((moBurner.VerifyProgress * 100) / moBurner.VerifyDataSize, Double), mintAktuaState, "prüfe Daten...", mblnAbort)
             End If
             ' Siehe ob es keinen Abbruch gibt
             If mblnAbort Then
@@ -748,6 +751,8 @@ Public Class clsBurner
                 ' moBurner_OnWriteDone passes True as the first argument on success, so a user
                 ' abort is reported as False in that position.
                 RaiseEvent EndProgress(False, "Abbruch durch Benutzer", 101560000015)
+                ' The abort is handled once; the next Burn starts without it.
+                mblnAbort = False
             End If
 
             mOldState = mintAktuaState

@@ -4,7 +4,8 @@
 ' folder per recorder (its name is the device name, sorted by name). A disc is in a recorder while the
 ' recorder's folder holds a folder "disc"; a burn copies the queued files into it (BurnISOImage writes a
 ' real ISO 9660/Joliet image instead). An optional file "capacity" in the recorder's folder gives the
-' size of its blank discs in bytes (default 737280000, an 80 min CD-R; above 900 MB it is a DVD).
+' size of its blank discs in bytes (default 737280000, an 80 min CD-R; above 900 MB it is a DVD), an
+' optional file "speed" the recorder's highest write speed as a factor (default 48 for a CD, 16 for a DVD).
 ' EjectMedium moves "disc" to "disc.ejected" (replacing an older one), LoadMedium moves it back; a
 ' finalized disc is marked by "disc.closed" and has no free blocks left.
 ' The write runs in steps on a Windows Forms timer, so OnWriteDone comes on the UI thread after Burn
@@ -148,7 +149,10 @@ Public Class MCDBControl
     ' ---------------- speeds (KB/s)
     Public ReadOnly Property MaxWriteSpeed As Integer
         Get
-            Return If(DiscIs >= DISC_DVDR, CInt(16 * DVD_1X), CInt(48 * CD_1X))
+            Dim dev As String = DeviceFolder()
+            Dim factor As Integer = If(DiscIs >= DISC_DVDR, 16, 48)
+            If dev IsNot Nothing AndAlso File.Exists(Path.Combine(dev, "speed")) Then factor = Integer.Parse(File.ReadAllText(Path.Combine(dev, "speed")).Trim())
+            Return If(DiscIs >= DISC_DVDR, CInt(factor * DVD_1X), CInt(factor * CD_1X))
         End Get
     End Property
 

@@ -76,4 +76,87 @@ Public Class BurnerTests
         Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() b.Burn())
         Assert.Equal("101560000011", ex.InnerException.Message)
     End Sub
+
+    <Fact>
+    Public Sub BurnWithoutFilesFails()
+        Directory.CreateDirectory(Path.Combine(mstrRoot, "Recorder A", "disc"))
+        Dim b As New clsBurner
+        b.ShowError = True
+        Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() b.Burn())
+        Assert.Equal("101560000001", ex.InnerException.Message)
+    End Sub
+
+    Private Shared Sub WaitFor(ByVal done As Func(Of Boolean))
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        While Not done() AndAlso sw.Elapsed.TotalSeconds < 30
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        End While
+    End Sub
+
+    <Fact>
+    Public Sub WritesAnIsoImageWithoutDisc()
+        Dim source As String = Archive(100000)
+        Dim b As New clsBurner
+        Dim ended As Boolean, ok As Boolean = False
+        AddHandler b.EndProgress, Sub(success As Boolean, m As String, n As Long)
+                                      ended = True
+                                      ok = success
+                                  End Sub
+        b.AddFile(source, "\")
+        b.ShowError = True
+        b.Burn2Iso = True
+        b.ISOFileName = Path.Combine(mstrRoot, "fehlt", "dasi.iso")
+        Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() b.Burn())
+        Assert.Equal("101560000016", ex.InnerException.Message)
+        b.ISOFileName = Path.Combine(mstrRoot, "dasi.iso")
+        b.Burn()
+        WaitFor(Function() ended)
+        Assert.True(ok)
+        Assert.True(New FileInfo(b.ISOFileName).Length > 100000)
+    End Sub
+
+    <Fact>
+    Public Sub AbortStopsThatBurnOnly()
+        Dim disc As String = Path.Combine(mstrRoot, "Recorder B", "disc")
+        Directory.CreateDirectory(disc)
+        Dim source As String = Archive(10000000)
+        Dim b As New clsBurner
+        Dim abortNow As Boolean = True, ended As Boolean, ok As Boolean = True, nr As Long
+        ' A handler cancels through the abort argument while the disc is written.
+        AddHandler b.Progressing, Sub(p As Double, s As Integer, t As String, ByRef a As Boolean)
+                                      If s = 1 AndAlso abortNow Then a = True
+                                  End Sub
+        AddHandler b.EndProgress, Sub(success As Boolean, m As String, n As Long)
+                                      If Not ended Then nr = n
+                                      ended = True
+                                      ok = ok And success
+                                  End Sub
+        b.Recorder = b.Recorders(1)
+        b.setRecorder(1)
+        b.AddFile(source, "\")
+        b.ShowError = True
+        b.FinalizeDisc = False
+        b.Burn()
+        WaitFor(Function() ended AndAlso Directory.Exists(disc & ".ejected"))
+        Assert.False(ok)
+        Assert.Equal(101560000015, nr)
+        ' The next burn of the same burner is not cancelled again.
+        abortNow = False
+        ended = False
+        ok = True
+        b.CloseRecorder()
+        b.Burn()
+        WaitFor(Function() ended)
+        Assert.True(ok)
+        Assert.Equal(File.ReadAllBytes(source), File.ReadAllBytes(Path.Combine(disc & ".ejected", "dasi.zip")))
+    End Sub
+
+    <Fact>
+    Public Sub GetsTheSpeedOfAFastDvdRecorder()
+        Directory.CreateDirectory(Path.Combine(mstrRoot, "Recorder A", "disc"))
+        File.WriteAllText(Path.Combine(mstrRoot, "Recorder A", "capacity"), "4700000000")
+        File.WriteAllText(Path.Combine(mstrRoot, "Recorder A", "speed"), "24")
+        Assert.Single(New clsBurner().GetDriveSpeed())
+    End Sub
 End Class

@@ -67,6 +67,43 @@ Public Class LanguageTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TranslateWindow_FromToLoadsTheTargetLanguage()
+        WriteLng("German", "lblHallo", "Hallo Welt", "btnOk", "Übernehmen")
+        WriteLng("English", "lblHallo", "Hello world", "btnOk", "Apply")
+        Dim lbl As Label = Nothing, btn As Button = Nothing
+        Using frm As Form = NewForm(lbl, btn)
+            Dim lang As New clsLanguage(frm, "German", mstrFolder, "")
+            lang.translateWindow()
+            lang.translateWindow(frm, "German", "English")
+            Assert.Equal("Hello world", lbl.Text)
+            Assert.Equal("Apply", btn.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TranslateWindow_TranslatesComboItemsAndTreeNodes()
+        WriteLng("German", "cboEins", "Eins", "nodWurzel", "Wurzel", "nodKind", "Kind")
+        Dim item As New Version(1, 2)
+        Using frm As New Form
+            Dim cbo As New ComboBox
+            cbo.Items.AddRange(New Object() {"cboEins", item})
+            Dim tvw As New TreeView
+            tvw.Nodes.Add("nodWurzel").Nodes.Add("nodKind")
+            frm.Controls.Add(cbo)
+            frm.Controls.Add(tvw)
+            Dim lang As New clsLanguage(frm, "German", mstrFolder, "")
+            lang.translateWindow()
+            Assert.Equal(New Object() {"Eins", item}, cbo.Items.Cast(Of Object).ToArray())
+            Assert.Equal("Wurzel", tvw.Nodes(0).Text)
+            Assert.Equal("Kind", tvw.Nodes(0).Nodes(0).Text)
+            lang.translateWindow(, True)
+            Assert.Equal("cboEins", cbo.Items(0))
+            Assert.Equal("nodWurzel", tvw.Nodes(0).Text)
+            Assert.Equal("nodKind", tvw.Nodes(0).Nodes(0).Text)
+        End Using
+    End Sub
+
     Private Shared Function OpenForm(ByVal typeName As String) As Form
         For Each f As Form In Application.OpenForms
             If f.GetType().Name = typeName AndAlso f.Visible Then Return f
@@ -122,18 +159,24 @@ Public Class LanguageTests
     End Sub
 
     <Fact>
-    Public Sub Einfuegen_PutsEachClipboardLineIntoItsRow()
-        WriteLng("english", "lblA", "Weiter", "lblB", "Ziel wählen", "lblC", "Beenden")
+    Public Sub KopierenEinfuegen_PutsEachClipboardLineIntoItsRow()
+        WriteLng("english", "lblA", "Weiter", "lblB", "Ziel wählen")
         Dim file As String = Path.Combine(mstrFolder, "english.lng")
         Dim lang As New clsLanguage(Nothing, "english", mstrFolder, mstrFolder)
+        Dim kopiert As String = Nothing
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick,
             Sub()
                 Dim editor As Form = OpenForm("frmLanguageEditorlinux")
                 If editor Is Nothing Then Exit Sub
                 tmr.Stop()
-                ' One translated line per row, joined as CopyGermanToClipboard joins them.
-                Clipboard.SetText(String.Join(Environment.NewLine, {"Continue", "Choose target", "Exit"}))
+                ' A row added in the grid and not saved yet.
+                Dim dgv As DataGridView = CType(editor.Controls.Find("dgvSprache", True)(0), DataGridView)
+                CType(dgv.DataSource, DataTable).Rows.Add("lblC", "Beenden")
+                CType(editor.Controls.Find("btnKopieren", True)(0), Button).PerformClick()
+                kopiert = Clipboard.GetText()
+                ' One translated line per row, in the form CopyGermanToClipboard gives.
+                Clipboard.SetText(kopiert.Replace("Weiter", "Continue").Replace("Ziel wählen", "Choose target").Replace("Beenden", "Exit"))
                 CType(editor.Controls.Find("btnEinfuegen", True)(0), Button).PerformClick()
                 Click(editor, "btnSpeichern")
                 Click(editor, "btnSchliessen")
@@ -142,8 +185,40 @@ Public Class LanguageTests
         lang.ShowEdit(file)
         tmr.Dispose()
 
+        Dim nl As String = Environment.NewLine
+        Assert.Equal("Weiter" & nl & "Ziel wählen" & nl & "Beenden" & nl, kopiert)
         Dim odt As DataTable = lang.OpenFile(file)
         Assert.Equal({"Continue", "Choose target", "Exit"}, odt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("realtext"))))
+    End Sub
+
+    <Fact>
+    Public Sub ShowEdit_LeavesAnUnreadableFileAsItIs()
+        Directory.CreateDirectory(mstrFolder)
+        Dim file As String = Path.Combine(mstrFolder, "german.lng")
+        IO.File.WriteAllText(file, "keine Sprachdatei")
+        Dim lang As New clsLanguage(Nothing, "german", mstrFolder, mstrFolder)
+        Dim ende As Date = Date.Now.AddSeconds(30)
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick,
+            Sub()
+                Dim meldung As Form = OpenForm("MessageBoxForm")
+                Dim editor As Form = OpenForm("frmLanguageEditorlinux")
+                If meldung IsNot Nothing Then
+                    meldung.Close()
+                ElseIf editor IsNot Nothing AndAlso editor.Enabled Then
+                    ' What a user would do in an editor showing an empty table.
+                    tmr.Stop()
+                    Click(editor, "btnSpeichern")
+                    Click(editor, "btnSchliessen")
+                ElseIf Date.Now > ende AndAlso editor IsNot Nothing Then
+                    editor.Close()
+                End If
+            End Sub
+        tmr.Start()
+        lang.ShowEdit(file)
+        tmr.Dispose()
+
+        Assert.Equal("keine Sprachdatei", IO.File.ReadAllText(file))
     End Sub
 
 End Class
