@@ -217,7 +217,7 @@ Public Class X5PosInfo
                             End If
                             ' Each ID line reads the whole config file again.
                             pos = LoadPosMandant(id)
-                            arr.Add(pos)
+                            If Not pos Is Nothing Then arr.Add(pos)
 
                         End If
                     End If
@@ -288,11 +288,11 @@ Public Class X5PosInfo
     End Sub
     ''' <summary>
     ''' Reads Kassenname from the first row of the Kassen table, and throws "EmptyPos" when the
-    ''' table has no rows. A connection is opened here only when _con is Nothing.
+    ''' table has no rows. A connection is opened here when _con is Nothing or is not on DBPath.
     ''' </summary>
     Private Function GetPosName(ByVal DBPath As String) As String
         Dim strReturn As String = ""
-        If _con Is Nothing Then
+        If _con Is Nothing OrElse _con.DataSource <> DBPath Then
             Try
                 If Not InitializePosDBConnection(DBPath) Then
                     Throw New Exception("Konnte keine Verbindung zur Kassendatenbank '" & DBPath & "' aufbauen.")

@@ -71,7 +71,12 @@ Public Class calriNix
             Return moBackButton
         End Get
         Set(ByVal value As Button)
+            If Not moBackButton Is Nothing Then
+                RemoveHandler moBackButton.Click, AddressOf ClickBackward
+                moBackButton.Parent = Nothing
+            End If
             moBackButton = value
+            If Not moBackButton Is Nothing Then AddHandler moBackButton.Click, AddressOf ClickBackward
         End Set
     End Property
 
@@ -84,7 +89,12 @@ Public Class calriNix
             Return moFowardButton
         End Get
         Set(ByVal value As Button)
+            If Not moFowardButton Is Nothing Then
+                RemoveHandler moFowardButton.Click, AddressOf ClickForward
+                moFowardButton.Parent = Nothing
+            End If
             moFowardButton = value
+            If Not moFowardButton Is Nothing Then AddHandler moFowardButton.Click, AddressOf ClickForward
         End Set
     End Property
 
@@ -109,7 +119,7 @@ Public Class calriNix
         Me.NextStep(Nothing)
     End Sub
     Private Sub NextStep(ByVal sender As Control)
-        If Me.CheckEssentialsForStep(mintActualStep, sender) Then
+        If tcAssist.TabCount > mintActualStep + 1 + mintAdditionalSteps AndAlso Me.CheckEssentialsForStep(mintActualStep, sender) Then
             mintLastStep = mintActualStep
             ' Skips mintAdditionalSteps pages. Example: step 2 with 1 additional step goes to step
             ' 4.
@@ -121,7 +131,7 @@ Public Class calriNix
     End Sub
 
     Public Sub BackStep()
-        Me.BackStep(Nothing)
+        Me.BackStep(moBackButton)
     End Sub
     Private Sub BackStep(ByVal sender As control)
         mintLastAdditionalSteps = mintAdditionalSteps
@@ -236,8 +246,8 @@ Public Class calriNix
             moBackButton.Text = "Zurück"
             ' ShowContent keeps this control in the group box because of this name.
             moBackButton.Name = "Back"
-            ' Only a button created here gets the Click handler. A button assigned through
-            ' BackwardButton is only renamed and repositioned.
+            ' A button assigned through BackwardButton gets the Click handler there and is only
+            ' renamed and repositioned here.
             moBackButton.Parent = moGroupBox
             moBackButton.Left = 10
             ' Sits at the bottom-left with a 10 pixel margin. Resize calls this again to move it.
@@ -312,8 +322,8 @@ Public Class calriNix
     End Sub
 
     ''' <summary>
-    ''' Only the back button maps to Backward. A Nothing sender, which includes the public
-    ''' BackStep(), reports Forward.
+    ''' Only the back button, which the public BackStep() passes too, maps to Backward. A Nothing
+    ''' sender, as from the public NextStep(), reports Forward.
     ''' </summary>
     Private Function GetWay(ByVal sender As Control) As eChangedWay
         If sender Is Nothing Then

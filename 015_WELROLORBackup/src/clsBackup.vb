@@ -281,6 +281,8 @@ Public Class clsBackup
                                             Throw ex_User
                                         End If
 
+                                    Else
+                                        Throw ex_User
                                     End If
                                 End Try
                                 mblnIsBurning = True
@@ -405,7 +407,7 @@ Public Class clsBackup
         If mblnIsBurning = False Then
             RaiseEvent EndBackup(bRet)
         End If
-        Return Nothing
+        Return bRet
     End Function
 
     Public Function RestoreIt() As Boolean
@@ -759,6 +761,7 @@ Public Class clsBackup
                     Else
                         sRet = sDir.ToString
                     End If
+                    If sRet.Length <> 0 Then Exit For
                 Next
             Else
                 sRet = sPrintserverpath
@@ -1473,7 +1476,7 @@ Public Class clsBackup
                             'Alleinstehender Pfad, die zip datei registrieren
                             fnpPs = New clsSicherungsSatzConfig
                             fnpPs.Printserver = oZip.ZipFile
-                            fnpPs.Mandantenname = oCFG.Mandantenname
+                            fnpPs.Mandantenname = PsPath("MandantName").ToString
                             If oConfigList Is Nothing Then
                                 oConfigList = New ArrayList
                             End If
@@ -1664,7 +1667,7 @@ Public Class clsBackup
     Private Sub ZipStart(ByVal Method As Zip.clsZip.eZipMethod)
     End Sub
 
-    Private Sub moBurner_EndProgress(ByVal failed As Boolean, ByVal errMsg As String, ByVal ErrNr As Long) Handles moBurner.EndProgress
+    Private Sub moBurner_EndProgress(ByVal succeeded As Boolean, ByVal errMsg As String, ByVal ErrNr As Long) Handles moBurner.EndProgress
         Dim sMeld As String
         AddLog("Bericht Brennvorgang:")
         For Each sMeld In moBurner.Errors
@@ -1678,7 +1681,7 @@ Public Class clsBackup
         Next
         IO.Directory.Delete(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi")
 
-        RaiseEvent EndBackup(failed)
+        RaiseEvent EndBackup(succeeded)
         moBurner = Nothing
     End Sub
 

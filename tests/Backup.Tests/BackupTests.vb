@@ -101,4 +101,45 @@ Public Class BackupTests
         Assert.Equal(sFehler, Assert.ThrowsAny(Of Exception)(Function() oBackup.BackItUp()).Message)
     End Sub
 
+    Private Shared Sub Packe(ByVal sOrdner As String, ByVal sZip As String)
+        Dim oZip As New clsZip
+        oZip.AddDirectory(sOrdner, True)
+        oZip.ZipFile = sZip
+        Assert.True(oZip.Compress())
+    End Sub
+
+    <Fact>
+    Public Sub RestoreOfAnOldArchiveFindsTheFormsFolderBesideAFolderWithoutLists()
+        ' The old archive holds X5_Backup.zip (the client's database backup) and X5_Formulare.zip
+        ' (its forms folder). The lists lie in the subfolder listed first; the one listed after it
+        ' holds none.
+        Dim sInhalt As String = StandIn.NewFolder()
+        Dim sBak As String = StandIn.NewFolder()
+        Assert.True(WELROLOR.Backup.X5Backup.clsX5MandantenInfo.SaveX5DB(1, sBak))
+        Packe(sBak, Path.Combine(sInhalt, "X5_Backup.zip"))
+        Dim sFormulare As String = StandIn.NewFolder()
+        Directory.CreateDirectory(Path.Combine(sFormulare, "A"))
+        Directory.CreateDirectory(Path.Combine(sFormulare, "B"))
+        Dim sOrdner As String() = Directory.GetDirectories(sFormulare)
+        For i As Integer = 1 To 5
+            File.WriteAllText(Path.Combine(sOrdner(0), "Liste " & i & ".lst"), "Liste")
+        Next
+        File.WriteAllText(Path.Combine(sOrdner(1), "Logo.bmp"), "Bild")
+        Packe(sFormulare, Path.Combine(sInhalt, "X5_Formulare.zip"))
+        Dim sArchiv As String = Path.Combine(StandIn.NewFolder(), "Sicherung.zip")
+        Packe(sInhalt, sArchiv)
+        Dim oBackup As New WELROLOR.Backup.clsBackup(StandIn.NewFolder())
+        oBackup.Config.Encrypt = False
+        oBackup.Config.BackupPath = sArchiv
+        oBackup.RestoreConfig.DBServer = StandIn.LocalServer
+        oBackup.RestoreConfig.DBUser = StandIn.Login
+        oBackup.RestoreConfig.DBPasswort = StandIn.Passwort
+        oBackup.RestoreConfig.FilesToRestore.Add(New WELROLOR.talvoFen.clsSicherungsSatzConfig With {
+            .Mandantenname = "Altbestand", .Backupname = sArchiv, .Printserver = "X5_Formulare.zip", .OldArchive = True})
+
+        oBackup.RestoreIt()
+
+        Assert.Equal(5, Directory.GetFiles(Path.Combine(StandIn.Host(), "Welrolor", "X5PrintServer-Altbestand"), "*.lst").Length)
+    End Sub
+
 End Class
