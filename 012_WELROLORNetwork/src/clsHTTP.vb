@@ -71,6 +71,8 @@ Public Class clsHTTP
         Catch ex As Exception
             Throw ex
         Finally
+            If Fs IsNot Nothing Then Fs.Close()
+            If HttpResp IsNot Nothing Then HttpResp.Close()
             httpReq = Nothing
             HttpResp = Nothing
             stream = Nothing
@@ -133,7 +135,7 @@ Public Class clsHTTP
                 ' into one entry. Lines end at carriage return.
                 For Each line As String In code
                     For Each c As Char In line
-                        If c <> Environment.NewLine Then
+                        If c <> Convert.ToChar(10) Then
                             If result Is Nothing Then result = New ArrayList
                             If c = Environment.NewLine Or c = Convert.ToChar(13) Then
                                 result.Add(temp)
@@ -144,7 +146,7 @@ Public Class clsHTTP
                         End If
                     Next
                 Next
-                If temp.Length <> 0 And result.Count = 0 Then
+                If temp.Length <> 0 Then
                     result.Add(temp)
                     temp = ""
                 End If
@@ -153,13 +155,15 @@ Public Class clsHTTP
             End If
 
         Catch ex As System.Net.WebException
-            Dim webError As New Exception(ex.Message, ex)
+            Throw New Exception(ex.Message, ex)
         Catch ex As Exception
             Return New ArrayList
         Finally
+            If readStream IsNot Nothing Then readStream.Close()
+            webclient.Dispose()
             webclient = Nothing
             readStream = Nothing
-            ' The caller always gets a list, even when nothing was read.
+            ' Unless a web error was thrown, the caller gets a list, even when nothing was read.
             If result Is Nothing Then result = New ArrayList
         End Try
 
@@ -207,6 +211,8 @@ Public Class clsHTTP
         Catch ex As Exception
             Throw ex
         Finally
+            If sr IsNot Nothing Then sr.Close()
+            If response IsNot Nothing Then response.Close()
             request = Nothing
             response = Nothing
             stream = Nothing

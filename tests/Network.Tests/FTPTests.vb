@@ -53,4 +53,92 @@ Public Class FTPTests
         Assert.Equal(-1, CInt(ftp.DoFileEvents(False)))
         Assert.DoesNotContain(name, Names(ftp.List("/")))
     End Sub
+
+    ''' <summary>A new folder of its own under /users/x5ftp, for cases that need one.</summary>
+    Private Shared Function NewRemoteFolder() As String
+        Dim remote As String = "/users/x5ftp/NetworkTests_" & Guid.NewGuid.ToString("N")
+        Dim ftp As New clsFTP(Server, User, Password, 21, "/")
+        ftp.AddFolderToCreate(remote, "/")
+        Assert.Equal(-1, CInt(ftp.DoFileEvents(False)))
+        Return remote
+    End Function
+
+    <Fact>
+    Public Sub AddWithEmptyPathArgument_UsesRemotePath()
+        Dim folder As String = ""
+        Dim name As String = NewLocalFile(folder)
+        Dim sub1 As String = "sub_" & Guid.NewGuid.ToString("N")
+        Dim ftp As New clsFTP(Server, User, Password, 21, "/")
+        ftp.RemotePath = NewRemoteFolder()
+        ftp.AddFolderToCreate(sub1, "")
+        ftp.AddFileToUpload(name, name, "", folder & "\")
+        ftp.DoFileEvents(False)
+        Assert.Contains(sub1, Names(ftp.List(ftp.RemotePath)))
+
+        ftp.AddFolderToDelete(sub1, "")
+        ftp.AddFileToDelete(name, "")
+        ftp.DoFileEvents(False)
+        Assert.Empty(Names(ftp.List(ftp.RemotePath)))
+    End Sub
+
+    <Fact>
+    Public Sub QueuedTransferThrows_ResultIsNoSuccess()
+        Dim folder As String = ""
+        Dim name As String = NewLocalFile(folder)
+        Dim remote As String = NewRemoteFolder()
+        For Each abort As Boolean In {False, True}
+            Dim ftp As New clsFTP(Server, User, Password, 21, remote)
+            AddHandler ftp.ErrorMsg, Sub(ex As Exception, ByRef bAbort As Boolean, ByRef bMore As Boolean) bAbort = abort
+            ftp.AddFileToUpload(name, name, "", folder & "\")
+            ftp.AddFileToUpload("fehlt.zip", "fehlt.zip", "", folder & "\")
+            ftp.AddFileToUpload(name, name, "", folder & "\")
+            Assert.Equal(clsFTP.FTPResults.AbgebrochenAutomatisch, ftp.DoFileEvents(False))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AbortDuringDownload_IsNoSuccess()
+        Dim folder As String = ""
+        Dim name As String = NewLocalFile(folder)
+        File.WriteAllBytes(Path.Combine(folder, name), New Byte(299999) {})
+        Dim ftp As New clsFTP(Server, User, Password, 21, NewRemoteFolder())
+        ftp.AddFileToUpload(name, name, "", folder & "\")
+        Assert.Equal(-1, CInt(ftp.DoFileEvents(False)))
+
+        AddHandler ftp.progress, Sub(value As Integer, maximum As Integer, percent As Double, text As String, ByRef bAbort As Boolean) bAbort = text.StartsWith("Download")
+        ftp.AddFileToDownload(name, "geladen.zip", "", folder & "\")
+        Assert.Equal(clsFTP.FTPResults.AbgebrochenUser, ftp.DoFileEvents(False))
+    End Sub
+
+    <Fact>
+    Public Sub Upload_FileOpenedForReadingElsewhere()
+        Dim folder As String = ""
+        Dim name As String = NewLocalFile(folder)
+        Dim ftp As New clsFTP(Server, User, Password, 21, NewRemoteFolder())
+        Using other As New FileStream(Path.Combine(folder, name), FileMode.Open, FileAccess.Read, FileShare.Read)
+            ftp.AddFileToUpload(name, name, "", folder & "\")
+            Assert.Equal(-1, CInt(ftp.DoFileEvents(False)))
+        End Using
+        Assert.Contains(name, Names(ftp.List(ftp.RemotePath)))
+    End Sub
+
+    <Fact>
+    Public Sub List_EntryOlderThanSixMonths_HasItsName()
+        Dim folder As String = ""
+        Dim name As String = NewLocalFile(folder)
+        Dim ftp As New clsFTP(Server, User, Password, 21, NewRemoteFolder())
+        ftp.AddFileToUpload(name, name, "", folder & "\")
+        Assert.Equal(-1, CInt(ftp.DoFileEvents(False)))
+        ' Sets the file's time on the server to 2020 (vsftpd's MDTM with a time), so the listing shows the year.
+        Using client As New Sockets.TcpClient("127.0.0.1", 21)
+            Dim reader As New StreamReader(client.GetStream)
+            Dim writer As New StreamWriter(client.GetStream) With {.AutoFlush = True, .NewLine = vbCrLf}
+            reader.ReadLine()
+            For Each command As String In {"USER " & User, "PASS " & Password, "MDTM 20200102030405 " & ftp.RemotePath & "/" & name}
+                writer.WriteLine(command)
+                Assert.StartsWith(If(command.StartsWith("USER"), "3", "2"), reader.ReadLine())
+            Next
+        End Using
+        Assert.Equal({name}, Names(ftp.List(ftp.RemotePath)))
+    End Sub
 End Class

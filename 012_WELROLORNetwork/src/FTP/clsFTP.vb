@@ -369,7 +369,7 @@ Namespace FTP
             If Not mdtFiles Is Nothing Then
                 Dim drFileinfo As DataRow = mdtFiles.NewRow
                 'Setzen des Remote Pfades
-                If RemotePath.Length = 0 Then
+                If sRemotePath.Length = 0 Then
                     If Not mstrRemoteFolder.EndsWith("/") Then
                         drFileinfo.Item("RemoteFile") = mstrRemoteFolder & "/" & sRemoteFile
                     Else
@@ -404,7 +404,7 @@ Namespace FTP
             If Not mdtFiles Is Nothing Then
                 Dim drFileinfo As DataRow = mdtFiles.NewRow
                 'Setzen des Remote Pfades
-                If RemotePath.Length = 0 Then
+                If sRemotePath.Length = 0 Then
                     If Not mstrRemoteFolder.EndsWith("/") Then
                         drFileinfo.Item("RemoteFile") = mstrRemoteFolder & "/" & sRemoteFolder
                     Else
@@ -438,7 +438,7 @@ Namespace FTP
             If Not mdtFiles Is Nothing Then
                 Dim drFileinfo As DataRow = mdtFiles.NewRow
                 'Setzen des Remote Pfades
-                If RemotePath.Length = 0 Then
+                If sRemotePath.Length = 0 Then
                     If Not mstrRemoteFolder.EndsWith("/") Then
                         drFileinfo.Item("RemoteFile") = mstrRemoteFolder & "/" & sRemoteFolder
                     Else
@@ -480,6 +480,7 @@ Namespace FTP
             Dim rowFile As DataRow
             Dim rows As ArrayList
             Dim lngFileSize As Long = 0
+            Dim blnError As Boolean = False
             ' With an empty queue neither loop runs, and the result stays AbgebrochenAutomatisch.
             DoFileEvents = FTPResults.AbgebrochenAutomatisch
             rows = Nothing
@@ -558,11 +559,13 @@ Namespace FTP
                                 ' handlers receive it twice. This raise passes False for
                                 ' moreMessages and lets the handler set mblnAbort.
                                 RaiseEvent ErrorMsg(ex, mblnAbort, False)
+                                DoFileEvents = FTPResults.AbgebrochenAutomatisch
+                                blnError = True
                                 If mblnAbort Then
 
                                     ' The outer Catch swallows this rethrow. The row removal after
                                     ' the loop is skipped, so every row stays queued, and the
-                                    ' result is whatever the last completed row returned.
+                                    ' result is AbgebrochenAutomatisch.
                                     Throw ex
                                 Else
                                     Continue For
@@ -585,6 +588,8 @@ Namespace FTP
                             End If
                         End If
                     Next
+                    ' A row that threw leaves the run failed, even when later rows succeeded.
+                    If blnError Then DoFileEvents = FTPResults.AbgebrochenAutomatisch
                     'Jetzt Löschen der Dateien
                     If Not rows Is Nothing Then
                         For Each rowFile In rows
@@ -858,6 +863,7 @@ Namespace FTP
 
                             fileStream.Close()
                             DownloadFile = FTPResults.Erfolgreich
+                            If mblnAbort Then DownloadFile = FTPResults.AbgebrochenUser
                         End If
                     End If
                 End If
@@ -1187,7 +1193,7 @@ Namespace FTP
                             ftp.UsePassive = mblnUsePassiv
                             ftp.Credentials = New NetworkCredential(mstrUser, mstrPW)
 
-                            fileStream = New FileStream(localfile, FileMode.Open)
+                            fileStream = New FileStream(localfile, FileMode.Open, FileAccess.Read)
                             ftpStream = Nothing
                             'Starting Transfering
                             mdblFileStart = Date.Now.ToOADate
@@ -1455,6 +1461,7 @@ Namespace FTP
             Dim blnLinux As Boolean
             Dim lngPos As Integer
             Dim blnName As Boolean
+            Dim iColumn As Integer = 0
             Dim arValues As ArrayList = Nothing
             Dim arList As ArrayList = Nothing
             Dim strStufen As String = ""
@@ -1510,14 +1517,18 @@ Namespace FTP
                             End If
                         Next
                         ' The name is everything after the first token that is a time such as
-                        ' "12:34". For "... Jan 01 12:34 my file.txt" this yields " my file.txt",
-                        ' and the leading space is cut further down.
+                        ' "12:34", or after the year that entries older than six months show in
+                        ' the eighth column instead. For "... Jan 01 12:34 my file.txt" this
+                        ' yields " my file.txt", and the leading space is cut further down.
                         For Each s1 As String In s.Split(" "c)
                             If Not blnDate Then
+                                If s1.Length <> 0 Then iColumn += 1
                                 If s1.Contains(":") Then
                                     If clsVB6.IsNumeric(s1.Replace(":", "")) Then
                                         blnDate = True
                                     End If
+                                ElseIf iColumn = 8 And s1.Length = 4 And clsVB6.IsNumeric(s1) Then
+                                    blnDate = True
                                 End If
                             ElseIf s1 <> " " Then
                                 strStufen &= " " & s1
