@@ -37,6 +37,8 @@ Public Class clsServerInfo
             ' The returned flag comes from IsConnected, which replaces the result of
             ' OpenDBByConnectionString.
             Connected = oConnection.IsConnected
+            ' The check needs the connection no longer.
+            oConnection.CloseConnection()
         Catch ex As Exception
             Throw ex
         End Try

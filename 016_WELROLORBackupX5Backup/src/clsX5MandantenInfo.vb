@@ -397,9 +397,9 @@ Public Class clsX5MandantenInfo
 
             oConnection = clsServerInfo.GetConnection(sServer, sUser, sPasswort)
 
-            ' This collapses doubled backslashes, so "D:\\Sich\\a.bak" becomes "D:\Sich\a.bak". A
-            ' leading "\\server" also becomes "\server".
-            Bakfile = Bakfile.Replace("\\", "\")
+            ' This collapses doubled backslashes after the first character, so "D:\\Sich\\a.bak"
+            ' becomes "D:\Sich\a.bak", while a network path "\\server\share\a.bak" keeps its "\\".
+            Bakfile = Bakfile.Substring(0, 1) & Bakfile.Substring(1).Replace("\\", "\")
 
             oMandantendaten.DBName = sLog
             oMandantendaten.DBPassword = sPasswort
@@ -549,10 +549,13 @@ Public Class clsX5MandantenInfo
                 AddError("Starte Backup")
 
                 ' Double quotes in the database name are doubled for the quoted identifier, and
-                ' single quotes in the path are doubled for the string literal. Success is judged
-                ' by whether the file exists afterwards. That path must hold the same file for SQL
-                ' Server and for this process, because File.Exists checks it locally.
+                ' single quotes in the path are doubled for the string literal. A failed BACKUP
+                ' throws with the server's message, so a file of the same name left by an earlier
+                ' backup is not taken for it. That path must hold the same file for SQL Server and
+                ' for this process, because File.Exists checks it locally.
                 If Not oMandantendialog.GetConnection.ExecuteSQL(Convert.ToString("BACKUP DATABASE """ & Replace(CStr(oMandantendialog.GetMandantenDaten.DBName), """", """""") & """ TO DISK = '" & Replace(strPath, "'", "''") & "\" & Replace(strBackup, "'", "''") & "' WITH FORMAT, INIT,  NAME = N'X5_Test4-Full Database Backup', SKIP, NOREWIND, NOUNLOAD,  STATS = 10")) Then
+                    AddError(oMandantendialog.GetConnection.LastErrorMsg)
+                    Throw New Exception("Die Datenbanksicherung ist fehlgeschlagen." & Environment.NewLine & oMandantendialog.GetConnection.LastErrorMsg)
                 End If
 
                 AddError("Backup beendet")

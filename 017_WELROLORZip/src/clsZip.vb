@@ -287,13 +287,13 @@ Public Class clsZip
             AddLog("Compressing: " & ZipFile)
             RaiseEvent StartProgress(eZipMethod.Compress)
             AddLog("  Prüfe ob Datei existiert")
-            ' Only an Abort answer stops the run. Yes deletes the old archive, and any other
-            ' answer continues; IO.File.Create below replaces an existing file either way.
+            ' An Abort or No answer stops the run and keeps the old archive. Yes deletes it, and any
+            ' other answer continues; IO.File.Create below replaces an existing file either way.
             If IO.File.Exists(ZipFile) = True Then
                 AddLog(eError.ZipFile_exists & ": " & ZipFile)
                 RaiseEvent Message(ZipFile, eError.ZipFile_exists, ueberUser)
                 AddLog("    -->User: " & ueberUser)
-                If ueberUser = eZipUserResponse.Abort Then
+                If ueberUser = eZipUserResponse.Abort Or ueberUser = eZipUserResponse.No Then
                     mblnAbort = True
                 ElseIf ueberUser = eZipUserResponse.Yes Then
                     AddLog("    -->" & eError.ZipFile_exists & " Try to Delete: " & ZipFile)
@@ -486,11 +486,11 @@ Public Class clsZip
                         Filecounts += 1
                         FileGesamt += tmp.CompressedSize
                         FilePregress += zpFl.Count
-                        ' The existence check looks only at DestinationFolder plus the entry's
-                        ' file name, so any subfolders in the entry name are ignored.
+                        ' The existence check looks at DestinationFolder plus the entry's name with
+                        ' its subfolders, where the entry is extracted to.
                         FlObj = New IO.FileInfo(tmp.Name)
                         AddLog("-" & DestinationFolder & "\" & FlObj.Name)
-                        If IO.File.Exists(DestinationFolder & "\" & FlObj.Name) = True Then
+                        If IO.File.Exists(DestinationFolder & "\" & tmp.Name) = True Then
                             AddLog("-- " & eError.ZipFile_exists & ":" & DestinationFolder & "\" & FlObj.Name)
                             ' An earlier answer ending in _AllFiles suppresses the Message event
                             ' for every later conflict and is reused as it stands. The literal
@@ -540,10 +540,11 @@ Public Class clsZip
                             ElseIf tmp.IsFile = True Then
                                 Try
                                     ' FastZip takes the third argument as a name filter of regular
-                                    ' expressions separated by ";". Characters such as "." or "+"
-                                    ' in an entry name are therefore read as patterns. Each call
-                                    ' opens the archive file again.
-                                    zpUp.ExtractZip(Zipfile, New IO.FileInfo(DestinationFolder & "\" & FlObj.Name).Directory.ToString, tmp.Name)
+                                    ' expressions separated by ";", so the entry name is escaped,
+                                    ' ";" too, and anchored to match this entry alone. Entries
+                                    ' answered No are left as they are. Each call opens the archive
+                                    ' file again.
+                                    If arNotPorcessetFiles Is Nothing OrElse arNotPorcessetFiles.Contains(tmp.Name) = False Then zpUp.ExtractZip(Zipfile, New IO.FileInfo(DestinationFolder & "\" & FlObj.Name).Directory.ToString, "^" & System.Text.RegularExpressions.Regex.Escape(tmp.Name).Replace(";", "\;") & "$")
                                 Catch ex As Exception
                                     Throw ex
                                 End Try
@@ -629,7 +630,7 @@ Public Class clsZip
                                     FilePregress += zpFl.Count
                                     FlObj = New IO.FileInfo(tmp.Name)
                                     AddLog("-" & Destinationfolder & "\" & FlObj.Name)
-                                    If IO.File.Exists(Destinationfolder & "\" & FlObj.Name) = True Then
+                                    If IO.File.Exists(Destinationfolder & "\" & tmp.Name) = True Then
                                         AddLog("-- " & eError.ZipFile_exists & ":" & Destinationfolder & "\" & FlObj.Name)
                                         If Not (UeberUser = eZipUserResponse.Abort_AllFiles Or UeberUser = eZipUserResponse.No_AllFiles Or UeberUser = eZipUserResponse.Retry_AllFiles Or UeberUser = eZipUserResponse.Yes_AllFiles) Then RaiseEvent Message(tmp.Name, 101400000001, UeberUser)
                                         AddLog("->User: " & UeberUser & "(" & Destinationfolder & "\" & FlObj.Name & ")")
@@ -662,10 +663,10 @@ Public Class clsZip
                                         End If
                                         FlObj = New IO.FileInfo(tmp.Name)
                                         zpUp.Password = mstrPW
-                                        ' Only the file-name part of the entry is passed as the
-                                        ' filter. It can therefore also match entries with that
-                                        ' name in other folders of the archive.
-                                        zpUp.ExtractZip(Zipfile, New IO.FileInfo(Destinationfolder & "\" & FlObj.Name).Directory.ToString, New IO.FileInfo(tmp.Name).Name)
+                                        ' The entry name is passed escaped and anchored as the
+                                        ' filter, so it matches this entry alone. Entries answered
+                                        ' No are left as they are.
+                                        If arNotPorcessetFiles Is Nothing OrElse arNotPorcessetFiles.Contains(tmp.Name) = False Then zpUp.ExtractZip(Zipfile, New IO.FileInfo(Destinationfolder & "\" & FlObj.Name).Directory.ToString, "^" & System.Text.RegularExpressions.Regex.Escape(tmp.Name).Replace(";", "\;") & "$")
                                         FilesAllreadyCompressed += tmp.CompressedSize
                                     End If
                                 Next

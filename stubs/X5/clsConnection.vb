@@ -60,6 +60,11 @@ Public Class clsConnection
         End Try
     End Function
 
+    Public Function CloseConnection() As Object
+        mConnected = False
+        Return Nothing
+    End Function
+
     Public Function LastErrorMsg() As String
         Return mError
     End Function

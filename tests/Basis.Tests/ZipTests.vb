@@ -59,4 +59,51 @@ Public Class ZipTests
         fehlt.AbortOnError = True
         Assert.ThrowsAny(Of Exception)(Sub() fehlt.DeCompress(NeuerOrdner()))
     End Sub
+
+    <Fact>
+    Public Sub NeinZumUeberschreibenBehaeltVorhandeneDateien()
+        Dim quelle As String = NeuerOrdner()
+        IO.Directory.CreateDirectory(IO.Path.Combine(quelle, "sub"))
+        For Each name As String In {"a.txt", "data.txt", "C++ Notiz.txt", "sub/b.txt", "sub/c.txt"}
+            IO.File.WriteAllText(IO.Path.Combine(quelle, name), "neu " & name)
+        Next
+        Dim archiv As String = IO.Path.Combine(NeuerOrdner(), "sicherung.zip")
+        Dim zip As New clsZip With {.ZipFile = archiv}
+        zip.AddDirectory(quelle, True)
+        Assert.True(zip.Compress())
+        Dim gefragt As New List(Of String)
+        Dim nein = Sub(File As String, Err As Long, ByRef UserResponse As clsZip.eZipUserResponse)
+                       gefragt.Add(File)
+                       UserResponse = clsZip.eZipUserResponse.No
+                   End Sub
+
+        Dim inhalt As Byte() = IO.File.ReadAllBytes(archiv)
+        Dim nochmal As New clsZip With {.ZipFile = archiv}
+        AddHandler nochmal.Message, nein
+        nochmal.Files.Add(IO.Path.Combine(quelle, "a.txt"))
+        Assert.False(nochmal.Compress())
+        Assert.Equal(inhalt, IO.File.ReadAllBytes(archiv))
+
+        ' Ganzes Archiv und ausgewählte Einträge: vorhandene Dateien, auch in Unterordnern, bleiben
+        For Each alle As Boolean In {True, False}
+            Dim ziel As String = NeuerOrdner()
+            IO.Directory.CreateDirectory(IO.Path.Combine(ziel, "sub"))
+            IO.File.WriteAllText(IO.Path.Combine(ziel, "data.txt"), "alt")
+            IO.File.WriteAllText(IO.Path.Combine(ziel, "sub", "b.txt"), "alt")
+            gefragt.Clear()
+            Dim entpacken As New clsZip With {.ZipFile = archiv}
+            AddHandler entpacken.Message, nein
+            If alle Then
+                Assert.True(entpacken.DeCompress(ziel))
+            Else
+                Assert.True(entpacken.DeCompressFiles(archiv, ziel, New clsZip().Browse(archiv)))
+            End If
+            Assert.Equal({"data.txt", "sub/b.txt"}, gefragt.OrderBy(Function(n) n).ToArray())
+            Assert.Equal("alt", IO.File.ReadAllText(IO.Path.Combine(ziel, "data.txt")))
+            Assert.Equal("alt", IO.File.ReadAllText(IO.Path.Combine(ziel, "sub", "b.txt")))
+            Assert.Equal("neu a.txt", IO.File.ReadAllText(IO.Path.Combine(ziel, "a.txt")))
+            Assert.Equal("neu C++ Notiz.txt", IO.File.ReadAllText(IO.Path.Combine(ziel, "C++ Notiz.txt")))
+            Assert.Equal("neu sub/c.txt", IO.File.ReadAllText(IO.Path.Combine(ziel, "sub", "c.txt")))
+        Next
+    End Sub
 End Class

@@ -30,6 +30,20 @@ Public Class X5MandantenInfoTests
     End Sub
 
     <Fact>
+    Public Sub FailedBackupDoesNotHandOverTheEarlierBackupOfTheDay()
+        Dim sFrueher As String = Path.Combine(mRoot, "MSSQL", "backup", "X5_Muster GmbH_" & Now.ToString("yyyyMMdd") & ".bak")
+        File.WriteAllText(sFrueher, "<Database />")
+        Dim sZiel As String = StandIn.NewFolder()
+
+        ' The server cannot write the backup file while another program reads it.
+        Using oLeser As New FileStream(sFrueher, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Dim ex = Assert.ThrowsAny(Of Exception)(Function() clsX5MandantenInfo.SaveX5DB(1, sZiel))
+            Assert.Contains("Cannot open backup device", ex.Message)
+        End Using
+        Assert.Empty(Directory.GetFiles(sZiel))
+    End Sub
+
+    <Fact>
     Public Sub RestoresABackupAsANewClient()
         Dim sZiel As String = StandIn.NewFolder()
         clsX5MandantenInfo.SaveX5DB(1, sZiel)
@@ -41,6 +55,14 @@ Public Class X5MandantenInfoTests
         Assert.Single(oNeu)
         Assert.Equal("X5_Kopie", oNeu(0)("catalog"))
         Assert.Equal(Path.Combine(mRoot, "Belege", "Muster"), oNeu(0)("PrintserverPath"))
+    End Sub
+
+    <Fact>
+    Public Sub RestoreHandsTheServerTheNetworkPathOfTheBackup()
+        Dim sBak As String = "\\nas.example\Sicherung\X5_Muster GmbH.bak"
+
+        Assert.Equal("", clsX5MandantenInfo.RestoreX5DB(sBak, "Kopie", StandIn.LocalServer, StandIn.Login, StandIn.Passwort))
+        Assert.Contains(clsX5MandantenInfo.Errors.Cast(Of String), Function(s) s.Contains("Cannot open backup device '" & sBak & "'"))
     End Sub
 
     <Fact>
