@@ -82,6 +82,7 @@ Public Class WindowsUpdateAgent
 
     End Property
     Public Function InstallWindowsUpdates() As Boolean
+        Dim blnError As Boolean = False
         Try
             Dim iCtr As Integer = 0
             Dim objUpdate, objInstaller, objUpdateList As Object
@@ -90,8 +91,7 @@ Public Class WindowsUpdateAgent
             objUpdateList = CreateObject("Microsoft.Update.UpdateColl")
 
             RaiseEvent StartTransaction(eUpdateAction.Install)
-            ' The list is cleared before searching again because AddUpdate appends, so without
-            ' this the results of an earlier search would be installed a second time.
+            ' The list of an earlier search is cleared before searching again.
             marUpdates = Nothing
 
             CheckForWindowsUpdates()
@@ -107,8 +107,8 @@ Public Class WindowsUpdateAgent
                     If Update.IsDownloaded Then
 
 
-                        ' For 5 updates, the third one reports (3 * 5) / 100 = 0.15.
-                        RaiseEvent Progress(eUpdateAction.Install, "Installiere " & Update.Title & "", (iCtr * marUpdates.Count) / 100)
+                        ' For 5 updates, the third one reports 3 * 100 / 5 = 60.
+                        RaiseEvent Progress(eUpdateAction.Install, "Installiere " & Update.Title & "", iCtr * 100 / marUpdates.Count)
 
                         ' A fresh collection for each update, so each installer call handles
                         ' exactly one update.
@@ -131,12 +131,13 @@ Public Class WindowsUpdateAgent
                 Throw New System.Exception("Keine Updates zum installieren vorhanden.")
             End If
         Catch ex As Exception
+            blnError = True
             Throw ex
 
         Finally
             ' Raised from Finally so every StartTransaction gets a matching end, even when the
             ' install throws.
-            RaiseEvent EndTransaction(False)
+            RaiseEvent EndTransaction(blnError)
 
         End Try
 
@@ -144,6 +145,7 @@ Public Class WindowsUpdateAgent
     Public Function DownloadWindowsUpdates() As Boolean
         Dim iCtr As Integer = 0
         Dim objDownloader, objUpdateList As Object
+        Dim blnError As Boolean = False
 
 
 
@@ -181,9 +183,10 @@ Public Class WindowsUpdateAgent
             End If
 
         Catch ex As Exception
+            blnError = True
             Throw ex
         Finally
-            RaiseEvent EndTransaction(False)
+            RaiseEvent EndTransaction(blnError)
         End Try
 
     End Function
@@ -218,6 +221,8 @@ Public Class WindowsUpdateAgent
 
         Try
             If Err.Number = 0 Then
+                ' AddUpdate appends, so the updates of an earlier search are dropped first.
+                marUpdates = Nothing
                 If SearchResult.Updates.Count > 0 Then
                     ' Returns the index of the last update found, for example 3 when 4 are found,
                     ' and -1 when none are found.

@@ -43,6 +43,7 @@ Public Class clsErrorHandler
     Optional ByVal MsgBStyle As MsgBoxStyle = MsgBoxStyle.OkOnly) As MsgBoxResult
         Dim frm As frmError = New frmError(Me)
         Dim mstrErrAdd As String = ""
+        Dim lngInnerErr As Long = 0
         If Me.mstrFunction Is Nothing Then Me.mstrFunction = ""
         mstrErr = ex.Message
         ' Any failure here is swallowed, and the function then returns 0.
@@ -79,8 +80,9 @@ Public Class clsErrorHandler
                 mstrStackTrace = "Keine Angabe"
             End If
             If Not ex.InnerException Is Nothing Then
-                If IsNumeric(ex.InnerException.Message) Then
-                    mlngErr = CLng(ex.InnerException.Message)
+                ' A digit string too long for a Long keeps the code found so far.
+                If IsNumeric(ex.InnerException.Message) AndAlso Long.TryParse(ex.InnerException.Message, lngInnerErr) Then
+                    mlngErr = lngInnerErr
                 End If
             End If
             If Trim(mstrErrAdd).Length = 0 Then

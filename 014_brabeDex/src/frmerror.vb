@@ -205,7 +205,7 @@ Public Class frmError
             MsgBox(ex.Message)
         Finally
             ' This runs even after an exception, so the overlay never stays over the parent.
-            If ofrm IsNot Nothing Then ofrm.Visible = False
+            If ofrm IsNot Nothing Then ofrm.Dispose()
         End Try
     End Function
 

@@ -32,6 +32,8 @@ Public Class WindowsUpdateAgentTests
         Dim agent As New WindowsUpdateAgent
         Assert.Equal(1L, agent.CheckForWindowsUpdates())
         Assert.Equal({"SW1", "SW3"}, Titles(agent))
+        agent.CheckForWindowsUpdates()
+        Assert.Equal({"SW1", "SW3"}, Titles(agent))
 
         Dim drivers As New WindowsUpdateAgent With {.UpdateType = WindowsUpdateAgent.eUpdateType.Driver}
         Assert.Equal(0L, drivers.CheckForWindowsUpdates())
