@@ -169,6 +169,7 @@ Public Class clsBackup
                             RaiseEvent Message("Bitte legen Sie in Beschreibbares Medium ins Laufwerk(" & moBurner.Recorders.Item(moConfig.CDRecorder) & ") ", intUserClick)
 
                             If intUserClick <> 4 Then
+                                blnSuccefull = False
                                 Exit Do
                             Else
                                 AddLog(" USER: wiederholt den Vorgang")
@@ -230,10 +231,12 @@ Public Class clsBackup
                 End If
 
                 'Temporäre Sachen löschen
-                For Each strDatei As String In System.IO.Directory.GetFiles(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi")
-                    If System.IO.File.Exists(strDatei) Then System.IO.File.Delete(strDatei)
-                Next
-                System.IO.Directory.Delete(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi")
+                If mblnIsBurning = False Then
+                    For Each strDatei As String In System.IO.Directory.GetFiles(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi")
+                        If System.IO.File.Exists(strDatei) Then System.IO.File.Delete(strDatei)
+                    Next
+                    System.IO.Directory.Delete(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi")
+                End If
             End If
         Catch ex As Exception
             Throw ex
@@ -242,6 +245,7 @@ Public Class clsBackup
         If mblnIsBurning = False Then
             RaiseEvent EndBackup(blnSuccefull)
         End If
+        Return blnSuccefull
 
     End Function
 
@@ -559,6 +563,7 @@ Public Class clsBackup
             If odtClientConfig IsNot Nothing Then odtClientConfig = Nothing
             If oDSclientConfig IsNot Nothing Then oDSclientConfig = Nothing
             If ofiClientDelete IsNot Nothing Then ofiClientDelete = Nothing
+            RestoreIt = SuccesDB And Not blnAnyError
             RaiseEvent EndBackup(SuccesDB)
         End Try
     End Function
@@ -575,6 +580,7 @@ Public Class clsBackup
                     Else
                         GetPrintserverRoot = strDir.ToString
                     End If
+                    If GetPrintserverRoot.Length <> 0 Then Exit For
                 Next
             Else
                 GetPrintserverRoot = sPrintserverpath
@@ -1393,7 +1399,7 @@ Public Class clsBackup
                         If lngFileSizeRead > 1024 Then
                             If dbTransferRate < DateTime.Now.ToOADate - lngStartTime Then
                                 lngPufferSize += 1024
-                            ElseIf dbTransferRate > DateTime.Now.ToOADate - lngStartTime Then
+                            ElseIf dbTransferRate > DateTime.Now.ToOADate - lngStartTime And lngPufferSize > 512 Then
                                 lngPufferSize -= 512
                             End If
                             dbTransferRate = DateTime.Now.ToOADate - lngStartTime

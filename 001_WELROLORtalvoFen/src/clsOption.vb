@@ -414,6 +414,7 @@ Public Class clsOption
                             End If
                         ElseIf dttemp.TableName = "X5Catalogs" Then
                             If dttemp.Rows.Count <> 0 Then
+                                marX5Catalogs = New ArrayList
                                 For Each rwOptions In dttemp.Rows
                                     If Me.marX5Catalogs Is Nothing Then marX5Catalogs = New ArrayList
                                     marX5Catalogs.Add(rwOptions("X5Catalog"))
@@ -675,7 +676,8 @@ Public Class clsOption
                     End If
                 End If
             Else
-                SaveOptions()
+                SaveOptions(Path, filename)
+                Return False
             End If
             mblnReturn = True
         Catch ex As Exception

@@ -273,15 +273,15 @@ Public Class clsPath
         End Try
     End Function
 
-    <DescriptionAttribute("Erhalten aller Netzwerklaufwerke")> _
+    <DescriptionAttribute("Erhalten aller Laufwerke des angegebenen Typs")> _
       Public Shared Function GetDrives(Optional ByVal Drivetype As DriveType = DriveType.Unknown) As DriveInfo()
         Dim pAllDrives As System.Collections.ArrayList = Nothing
         Dim pSearchdir As DriveInfo
         Try
-            ' The result holds only network drives. The Finally block makes sure an empty array,
-            ' never Nothing, comes back when there are none.
+            ' The result holds the drives of the given type, all drives for the default. The Finally
+            ' block makes sure an empty array, never Nothing, comes back when there are none.
             For Each pSearchdir In DriveInfo.GetDrives
-                If pSearchdir.DriveType = DriveType.Network Then
+                If pSearchdir.DriveType = Drivetype Or Drivetype = DriveType.Unknown Then
                     If pAllDrives Is Nothing Then
                         pAllDrives = New System.Collections.ArrayList
                     End If
@@ -486,6 +486,7 @@ Public Class clsPath
             ' Nothing is written to the folder until this call; the removals and additions above
             ' only change the in-memory copy.
             pDirInfo.SetAccessControl(pdc)
+            Return True
         Catch exc As Exception
             Throw exc
         End Try

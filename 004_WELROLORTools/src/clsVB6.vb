@@ -15,10 +15,10 @@ Public Class clsVB6
                     pret = True
                     pHasNumber = True
                 Else
-                    ' A comma or minus passes only if the string does not end with that character:
-                    ' "1,5" is True, "1," is False.
+                    ' A comma or minus passes only once and not as the last character, a minus
+                    ' only in front: "1,5" and "-5" are True, "1,", "1,2,3" and "1-2" are False.
                     If c = "," Or c = "-" Then
-                        If str.Substring(str.Length - 1) <> c Then
+                        If str.Substring(str.Length - 1) <> c And str.IndexOf(c) = str.LastIndexOf(c) And (c = "," Or str.IndexOf(c) = 0) Then
                             pHasSign = True
                         Else
                             pret = False

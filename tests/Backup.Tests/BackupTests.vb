@@ -32,7 +32,15 @@ Public Class BackupTests
             Assert.True(.SaveOptions(sDir, "Auftrag.buj"))
         End With
 
+        Dim oAnders As New WELROLOR.talvoFen.clsOption
+        oAnders.X5Catalogs.Add(2)
+        Assert.True(oAnders.SaveOptions(sDir, "Anders.buj"))
+
         Dim oConfig As WELROLOR.talvoFen.clsOption = New WELROLOR.Backup.clsBackup(sDir).Config
+        Dim sDefault As String = Path.Combine(StandIn.Host(), "WELROLOR", "default.buj")
+        Dim abDefault As Byte() = File.ReadAllBytes(sDefault)
+        ' A file loaded before (as every clsBackup loads default.buj) leaves none of its clients.
+        Assert.True(oConfig.LoadOptions(Path.Combine(sDir, "Anders.buj")))
         Assert.True(oConfig.LoadOptions(Path.Combine(sDir, "Auftrag.buj")))
         Assert.False(oConfig.OnDisk)
         Assert.True(oConfig.WELROLORTresor)
@@ -43,6 +51,10 @@ Public Class BackupTests
         Assert.Equal(sDir, Assert.Single(oConfig.OtherFolders))
         Dim oRow As DataRow = Assert.Single(oConfig.Printserver.Rows.Cast(Of DataRow))
         Assert.Equal({"1", sBelege, "True", "False", "True", "False", "Muster GmbH"}, oRow.ItemArray.Select(Function(v) CStr(v)))
+
+        ' A missing file loads nothing and leaves default.buj as it was.
+        Assert.False(oConfig.LoadOptions(sDir, "Fehlt.buj"))
+        Assert.Equal(abDefault, File.ReadAllBytes(sDefault))
     End Sub
 
     <Fact>
@@ -76,7 +88,7 @@ Public Class BackupTests
         oBackup.Config.AddPrintserver(1, sBelege, True, True, True, True)
         oBackup.Config.OtherFolders.Add(sWeitere)
 
-        oBackup.BackItUp()
+        Assert.True(oBackup.BackItUp())
 
         Dim oInhalt As List(Of String) = New clsZip().Browse(sArchiv).Cast(Of String).OrderBy(Function(s) s, StringComparer.Ordinal).ToList()
         Assert.Equal({"DBMuster GmbH.zip", "Muster GmbH.conf", "OF.zip", "PSMuster GmbH.zip", "of.conf"}, oInhalt)
@@ -88,6 +100,84 @@ Public Class BackupTests
         Assert.Equal("PSMuster GmbH.zip", oSatz.Printserver)
         Assert.False(oSatz.OldArchive)
         Assert.Equal(sWeitere, Assert.Single(oBackup.GetConfigOFFromFile(StandIn.NewFolder()).Rows.Cast(Of DataRow))("Directory"))
+    End Sub
+
+    <Fact>
+    Public Sub BackupToDiskCopiesTheWholeArchiveWhenTheCopyGetsFaster()
+        Dim sWeitere As String = StandIn.NewFolder()
+        Dim abDaten(65535) As Byte
+        Call New Random(1).NextBytes(abDaten)
+        File.WriteAllBytes(Path.Combine(sWeitere, "Daten.bin"), abDaten)
+        Dim sArchiv As String = Path.Combine(StandIn.NewFolder(), "Sicherung.zip")
+        Dim oBackup As New WELROLOR.talvoFen.clsBackup(StandIn.NewFolder())
+        oBackup.Config.OnDisk = True
+        oBackup.Config.BackupPath = sArchiv
+        oBackup.Config.X5Catalogs.Add(1)
+        oBackup.Config.OtherFolders.Add(sWeitere)
+        ' Each block of the copy (its progress has no text) takes half as long as the one before.
+        Dim iBlock As Integer = 0
+        AddHandler oBackup.Progress, Sub(v As Integer, m As Integer, t As String)
+                                         If t.Length = 0 Then
+                                             iBlock += 1
+                                             Threading.Thread.Sleep(3200 >> Math.Min(iBlock, 31))
+                                         End If
+                                     End Sub
+
+        Assert.True(oBackup.BackItUp())
+
+        Assert.Contains("OF.zip", New clsZip().Browse(sArchiv).Cast(Of String))
+    End Sub
+
+    <Fact>
+    Public Sub BackupOnDiscBurnsTheArchiveOrFailsWhenTheUserGivesNoDisc()
+        Dim sRecorder As String = Path.Combine(StandIn.NewFolder(), "Recorder A")
+        Directory.CreateDirectory(sRecorder)
+        Environment.SetEnvironmentVariable("MCDB_RECORDERS", Path.GetDirectoryName(sRecorder))
+        Dim oBackup As New WELROLOR.talvoFen.clsBackup(StandIn.NewFolder())
+        oBackup.Config.OnDisk = False
+        oBackup.Config.CD = True
+        oBackup.Config.BackupPath = "\"
+        oBackup.Config.X5Catalogs.Add(1)
+        Dim oErfolg As New List(Of Boolean)
+        AddHandler oBackup.EndBackup, Sub(b) oErfolg.Add(b)
+        AddHandler oBackup.Message, Sub(t As String, ByRef a As Object) a = MsgBoxResult.Cancel
+
+        ' No disc, and the user cancels instead of inserting one.
+        Assert.False(oBackup.BackItUp())
+        Assert.Equal({False}, oErfolg)
+
+        Directory.CreateDirectory(Path.Combine(sRecorder, "disc"))
+        oErfolg.Clear()
+        Assert.True(oBackup.BackItUp())
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        While oErfolg.Count = 0 AndAlso sw.Elapsed.TotalSeconds < 30
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        End While
+        Assert.Equal({True}, oErfolg)
+        ' clsBurner ejects the disc after the write.
+        Assert.Contains("DBMuster GmbH.zip", New clsZip().Browse(Path.Combine(sRecorder, "disc.ejected", "dasi.zip")).Cast(Of String))
+    End Sub
+
+    <Fact>
+    Public Sub RestoreOfTheBackupSucceeds()
+        Dim sArchiv As String = Path.Combine(StandIn.NewFolder(), "Sicherung.zip")
+        Dim oBackup As New WELROLOR.talvoFen.clsBackup(StandIn.NewFolder())
+        oBackup.Config.OnDisk = True
+        oBackup.Config.BackupPath = sArchiv
+        oBackup.Config.X5Catalogs.Add(1)
+        Assert.True(oBackup.BackItUp())
+
+        Dim oRestore As New WELROLOR.talvoFen.clsBackup(StandIn.NewFolder())
+        oRestore.Config.BackupPath = sArchiv
+        oRestore.RestoreConfig.DBServer = StandIn.LocalServer
+        oRestore.RestoreConfig.DBUser = StandIn.Login
+        oRestore.RestoreConfig.DBPasswort = StandIn.Passwort
+        oRestore.RestoreConfig.FilesToRestore.AddRange(oRestore.GetConfigFromFile(StandIn.NewFolder()))
+        ' The client exists: overwrite it.
+        AddHandler oRestore.Message, Sub(t As String, ByRef a As Object) a = MsgBoxResult.No
+
+        Assert.True(oRestore.RestoreIt(), String.Join(Environment.NewLine, oRestore.Log))
     End Sub
 
     <Theory>

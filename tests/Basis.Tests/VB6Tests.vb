@@ -10,6 +10,8 @@ Public Class VB6Tests
         Assert.False(clsVB6.IsNumeric("5-"))
         Assert.False(clsVB6.IsNumeric("-"))
         Assert.False(clsVB6.IsNumeric("12a"))
+        Assert.False(clsVB6.IsNumeric("1-2"))
+        Assert.False(clsVB6.IsNumeric("1,2,3"))
         Assert.False(clsVB6.IsNumeric(""))
         Assert.False(clsVB6.IsNumeric(Nothing))
     End Sub
