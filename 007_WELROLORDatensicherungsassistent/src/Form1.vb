@@ -97,6 +97,7 @@ Public Class Form1
         ' Clear first, so the list is emptied even when a check below exits early.
         lstView.Items.Clear()
         lstView.Groups.Clear()
+        lstView.Columns.Clear()
         If node Is Nothing Then Exit Sub
         If node Is Nothing Then Exit Sub
         If registrykey Is Nothing Then Exit Sub

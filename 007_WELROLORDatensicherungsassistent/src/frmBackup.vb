@@ -54,14 +54,16 @@ Public Class frmBackup
 
     ''' <summary>
     ''' Runs the wizard without clicks. It reloads as on form load, then presses Weiter until step
-    ''' 9, where the backup starts. A step whose check fails leaves miSchritt unchanged and is tried
-    ''' again.
+    ''' 9, where the backup starts. A step whose check fails leaves miSchritt unchanged and ends the
+    ''' run there.
     ''' </summary>
     Sub Verbose()
         Me.frmMain_Load(Nothing, Nothing)
         mblnVerbose = True
         Do While miSchritt < 9
+            Dim iSchritt As Integer = miSchritt
             Button1_Click(Nothing, Nothing)
+            If miSchritt = iSchritt Then Exit Do
         Loop
     End Sub
 
@@ -100,22 +102,11 @@ Public Class frmBackup
 
     ''' <summary>
     ''' Shows wizard step iSchritt by moving that tab page's controls into gpContent. TabControl1
-    ''' stays hidden and only holds the pages. Controls now in gpContent go back to page iSchritt -
-    ''' 1 when moving forward, or to page iSchritt + 1 when moving back, with 0 as the lowest page.
+    ''' stays hidden and only holds the pages. Controls now in gpContent go back to the page shown
+    ''' until now (ischrittbefore), also when the step jumps over pages.
     ''' </summary>
     Private Sub ShowContent(ByVal iSchritt As Integer, Optional ByVal forward As Boolean = True)
         If TabControl1.TabCount >= iSchritt Then
-            If forward Then
-                ischrittbefore = iSchritt - 1
-            Else
-                ischrittbefore = iSchritt + 1
-            End If
-
-            If ischrittbefore < 0 Then
-                ischrittbefore = 0
-            End If
-
-
             gpContent.Text = TabControl1.TabPages(iSchritt).Text
             Dim index As Integer
             For index = gpContent.Controls.Count - 1 To 0 Step -1
@@ -126,6 +117,7 @@ Public Class frmBackup
                 TabControl1.TabPages(iSchritt).Controls(index).Visible = True
                 TabControl1.TabPages(iSchritt).Controls(index).Parent = gpContent
             Next
+            ischrittbefore = iSchritt
             ' Weiter is off on the last page (index 9) and Zurück is off on the first.
             If iSchritt >= TabControl1.TabPages.Count - 1 Then
                 cmdWeiter.Enabled = False
@@ -146,7 +138,13 @@ Public Class frmBackup
 
         Else
 
-            miSchritt -= 1
+            miSchritt -= 1 + iLastAdditional
+            ' Back on a target page (4 to 7), the next Zurück undoes step 3's jump to it.
+            If miSchritt > 3 And miSchritt < 8 Then
+                iLastAdditional = miSchritt - 4
+            Else
+                iLastAdditional = 0
+            End If
 
         End If
         ShowContent(miSchritt, False)
@@ -317,6 +315,7 @@ Public Class frmBackup
 
                 Case 8
                     'Zusammenfassung
+                    lstZusammenfassung.Items.Clear()
                     lstZusammenfassung.Items.Add("Zusammenfassung der Datensicherung")
                     lstZusammenfassung.Items.Add("")
                     ' Step 3 sets exactly one of the four target flags, so one line is added here.
@@ -512,38 +511,46 @@ Public Class frmBackup
                 End If
                 ' Tags 1 to 4 pick the target page, and Button1_Click adds one more. From step 3:
                 ' drive (1) gives 3 + 0 + 1 = 4, FTP (2) gives 5, vault (3) gives 6, optical (4)
-                ' gives 7.
-                miSchritt = miSchritt + iTag - 1
-                iLastAdditional = iTag - 1
+                ' gives 7. Without a choice the step stays.
+                If CheckEingaben Then
+                    miSchritt = miSchritt + iTag - 1
+                    iLastAdditional = iTag - 1
+                End If
             Case 4
                 'Speicherort Browsen
                 If moBackup.Config.BackupPath.Length = 0 Then
                     MessageBox.Show("Bitte geben Sie den Pfad und Dateiname des Sicherungssatzes an!", "Wählen des Sicherungspfades", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly, False)
+                Else
+                    ' From the drive page, 4 + 3 + 1 = 8, so the next page shown is the summary.
+                    miSchritt = miSchritt + 3
+                    iLastAdditional = 3
+                    CheckEingaben = True
                 End If
-                ' From the drive page, 4 + 3 + 1 = 8, so the next page shown is the summary.
-                miSchritt = miSchritt + 3
-                iLastAdditional = 3
-                CheckEingaben = True
             ' FTP page: 5 + 2 + 1 = 8, the summary. The step only passes when CheckFTP succeeds.
             Case 5
                 'Letzte eingaben testsen
-                miSchritt = miSchritt + 2
-                iLastAdditional = 2
                 CheckEingaben = moBackup.CheckFTP
+                If CheckEingaben Then
+                    miSchritt = miSchritt + 2
+                    iLastAdditional = 2
+                End If
 
             ' Vault page: 6 + 1 + 1 = 8. The target path is set to the root "\" whether or not the
             ' login check passes.
             Case 6
                 'letzte Abfrage Tresor
-                miSchritt = miSchritt + 1
-                iLastAdditional = 1
                 CheckEingaben = moBackup.CheckWELROLORTresor
+                If CheckEingaben Then
+                    miSchritt = miSchritt + 1
+                    iLastAdditional = 1
+                End If
                 moBackup.Config.BackupPath = "\"
             ' Optical page: no jump, 7 + 1 = 8.
             Case 7
                 'CD
                 moBackup.Config.CDRecorder = Me.cmbRecorder.SelectedIndex
                 CheckEingaben = True
+                iLastAdditional = 0
             Case 8
                 'Zusammenfassung
                 CheckEingaben = True
@@ -848,12 +855,13 @@ Public Class frmBackup
             Else
                 SFD.InitialDirectory = WELROLOR.Tools.clsPath.Desktop
             End If
-            ' The default name is the current time with spaces and colons removed and dots turned
-            ' into hyphens, so a date written with dots adds no extra extension.
-            SFD.FileName = "DatensicherungX5" & Date.Now.ToString.Replace(" ", "").Replace(":", "").Replace(".", "-")
+            ' The default name is the current time with spaces and colons removed and dots and slashes
+            ' turned into hyphens, so a date written with dots adds no extra extension and one with
+            ' slashes no folders.
+            SFD.FileName = "DatensicherungX5" & Date.Now.ToString.Replace(" ", "").Replace(":", "").Replace(".", "-").Replace("/", "-")
 
 
-            SFD.ShowDialog(Me)
+            If SFD.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then Exit Sub
             If SFD.FileName <> "" Then
 
 
@@ -861,6 +869,7 @@ Public Class frmBackup
                 If File.Exists Then
                     If MessageBox.Show("Die Datei '" & File.Name & "' Existiert schon, soll die Existierende Datei überschrieben werden?", "Sicherungssatz ist schon vorhanden", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, MessageBoxOptions.DefaultDesktopOnly, False) = Windows.Forms.DialogResult.No Then
                         cmdSearchSavePath_Click(sender, e)
+                        Exit Sub
                     End If
                 End If
                 txtPfad.Text = SFD.FileName
@@ -885,13 +894,14 @@ Public Class frmBackup
     Private Sub cmdSaveConfig_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSaveConfig.Click
         SFD.InitialDirectory = WELROLOR.Tools.clsPath.Desktop
         SFD.FileName = "WELROLOR X5 Datensicherung"
-        SFD.ShowDialog(Me)
+        If SFD.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then Exit Sub
         If SFD.FileName <> "" Then
 
             Dim file As New IO.FileInfo(SFD.FileName)
             If file.Exists Then
                 If MessageBox.Show("Die Datei '" & file.Name & "' Existiert schon, soll die existierende Datei überschrieben werden?", "Konfiguration ist schon vorhanden", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.No Then
                     cmdSaveConfig_Click(sender, e)
+                    Exit Sub
                 Else
 
                 End If

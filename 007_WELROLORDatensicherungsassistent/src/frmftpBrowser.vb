@@ -65,6 +65,9 @@ Public Class frmftpBrowser
     Private Sub lstDirectorys_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstDirectorys.SelectedIndexChanged
         Dim sPath As String = ""
         If Not lstDirectorys.SelectedItem Is Nothing Then
+            ' A zip chosen before only extended the path while its folder stays listed, so the path
+            ' goes back to that folder first ("/a/b.zip" to "/a", "/b.zip" to "/").
+            If txtPath.Text.EndsWith("zip") Then txtPath.Text = txtPath.Text.Substring(0, Math.Max(txtPath.Text.LastIndexOf("/"), 1))
             If Not lstDirectorys.SelectedItem = ".." Then
                 ' Root "/" already ends with a slash, so none is added: "/" plus "a" gives "/a".
                 If txtPath.Text.EndsWith("/") Then

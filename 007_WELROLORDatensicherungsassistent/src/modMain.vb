@@ -127,6 +127,7 @@ Module modMain
             For Each strSINGLEtxt In moBackup.Log
                 strtext &= strSINGLEtxt & Environment.NewLine
             Next
+            AddToEventLog("Während der Ausführung ist ein schwerwiegender Fehler aufgetreten." & Environment.NewLine & ex.Message & Environment.NewLine & "Trace: " & Environment.NewLine & ex.StackTrace, EventLogEntryType.Error)
 
 
         Finally
@@ -151,9 +152,9 @@ Module modMain
                     If IO.Directory.Exists(tools.clsPath.WELROLORLog & "\Dasi") Then
 
 
-                        ' Dots and colons from the current date and time are replaced because a
-                        ' colon is not allowed in a file name.
-                        sw = New IO.StreamWriter(tools.clsPath.WELROLORLog & "\Dasi\DatenruecksicherungLog_" & Date.Now.ToString.Replace(".", "_").Replace(":", "_") & ".txt")
+                        ' Dots, colons and slashes from the current date and time are replaced
+                        ' because a colon is not allowed in a file name and a slash separates folders.
+                        sw = New IO.StreamWriter(tools.clsPath.WELROLORLog & "\Dasi\DatenruecksicherungLog_" & Date.Now.ToString.Replace(".", "_").Replace(":", "_").Replace("/", "_") & ".txt")
                         For Each strLine In ar
                             sw.WriteLine(strLine)
                         Next

@@ -132,6 +132,115 @@ Public Class AssistentTests
         End Using
     End Sub
 
+    ''' <summary>The page the wizard shows: its title and the names of the controls in it.</summary>
+    Private Shared Function Inhalt(ByVal c As Control) As String
+        Return c.Text & ": " & String.Join(" ", c.Controls.Cast(Of Control).Select(Function(k) k.Name).OrderBy(Function(s) s))
+    End Function
+
+    <Fact>
+    Public Sub WizardShowsEachTargetPageWithItsOwnControlsAndStaysWhereAStepFails()
+        Dim sArchiv As String = Path.Combine(StandIn.NewFolder(), "Sicherung.zip")
+        Dim sKonfiguration As String = Path.Combine(Environment.CurrentDirectory, "WELROLOR X5 Datensicherung.buj")
+        File.Delete(sKonfiguration)
+        Using frm As New frmBackup, oBediener As New Bediener(
+            Function(f)
+                If f.GetType.Name = "MessageBoxForm" Then
+                    Bediener.Klicke(f, DialogResult.OK, "OK")
+                    Return True
+                ElseIf f.GetType.Name = "DialogForm" Then
+                    ' The user cancels the file dialog; it is the same form each time it opens.
+                    Bediener.Klicke(f, DialogResult.Cancel, "Cancel")
+                End If
+                Return False
+            End Function)
+            Dim aSeiten As String() = Bediener.Finde(Of TabControl)(frm, "TabControl1").TabPages.Cast(Of TabPage).Select(Function(p) Inhalt(p)).ToArray()
+            frm.Show()
+            Dim gpContent As GroupBox = Bediener.Finde(Of GroupBox)(frm, "gpContent")
+            Dim cmdWeiter As Button = Bediener.Finde(Of Button)(frm, "cmdWeiter")
+            Dim cmdzurueck As Button = Bediener.Finde(Of Button)(frm, "cmdzurueck")
+            Dim txtPfad As TextBox = Bediener.Finde(Of TextBox)(frm, "txtPfad")
+            cmdWeiter.PerformClick()
+            Bediener.Finde(Of TreeView)(frm, "trView").Nodes(0).Nodes(0).Checked = True
+            cmdWeiter.PerformClick()
+            cmdWeiter.PerformClick()
+
+            ' 3 without a target (as a job with none leaves it): the message, and step 3 stays.
+            Bediener.Finde(Of RadioButton)(frm, "rbLaufwerk").Checked = False
+            cmdWeiter.PerformClick()
+            Assert.Equal(aSeiten(3), Inhalt(gpContent))
+            Bediener.Finde(Of RadioButton)(frm, "rbFTP").Checked = True
+            cmdWeiter.PerformClick()
+            Assert.Equal(aSeiten(5), Inhalt(gpContent))
+
+            ' 5 with a wrong password stays, however often Weiter is pressed; the right one leads on.
+            Bediener.Finde(Of TextBox)(frm, "txtFTPServer").Text = "127.0.0.1"
+            Bediener.Finde(Of TextBox)(frm, "txtFTPUser").Text = "x5ftp"
+            Bediener.Finde(Of TextBox)(frm, "txtFTPPW").Text = "falsch"
+            cmdWeiter.PerformClick()
+            cmdWeiter.PerformClick()
+            Assert.Equal(aSeiten(5), Inhalt(gpContent))
+            Bediener.Finde(Of TextBox)(frm, "txtFTPPW").Text = "x5ftp-Test1"
+            cmdWeiter.PerformClick()
+            Assert.Equal(aSeiten(8), Inhalt(gpContent))
+
+            ' Zurück goes the way back: the FTP page, then the choice of target.
+            cmdzurueck.PerformClick()
+            Assert.Equal(aSeiten(5), Inhalt(gpContent))
+            cmdzurueck.PerformClick()
+            Assert.Equal(aSeiten(3), Inhalt(gpContent))
+
+            ' 6: a login that has passed its check, then a wrong password: Weiter fails and the step stays.
+            Bediener.Finde(Of RadioButton)(frm, "rbWELROLOR").Checked = True
+            cmdWeiter.PerformClick()
+            Assert.Equal(aSeiten(6), Inhalt(gpContent))
+            Bediener.Finde(Of TextBox)(frm, "txtWELROLORTresorBenutzer").Text = "x5ftp"
+            Bediener.Finde(Of TextBox)(frm, "txtWELROLORTresorPW").Text = "x5ftp-Test1"
+            Bediener.Finde(Of Button)(frm, "cmdCheckWELROLORTresor").PerformClick()
+            Assert.True(cmdWeiter.Enabled)
+            Bediener.Finde(Of TextBox)(frm, "txtWELROLORTresorPW").Text = "falsch"
+            Assert.ThrowsAny(Of Exception)(Sub() cmdWeiter.PerformClick())
+            cmdzurueck.PerformClick()
+            Assert.Equal(aSeiten(3), Inhalt(gpContent))
+
+            ' 4: the drive page with its own controls; an empty path stays, a cancelled search keeps the path.
+            Bediener.Finde(Of RadioButton)(frm, "rbLaufwerk").Checked = True
+            cmdWeiter.PerformClick()
+            Assert.Equal(aSeiten(4), Inhalt(gpContent))
+            txtPfad.Text = ""
+            cmdWeiter.PerformClick()
+            Assert.Equal(aSeiten(4), Inhalt(gpContent))
+            txtPfad.Text = sArchiv
+            Bediener.Finde(Of Button)(frm, "cmdSearchSavePath").PerformClick()
+            Assert.Equal(sArchiv, txtPfad.Text)
+            cmdWeiter.PerformClick()
+            Assert.Equal(aSeiten(8), Inhalt(gpContent))
+            ' The summary tells of this target alone, not of the FTP server chosen before.
+            Assert.Contains("Sicherungspfad: " & sArchiv, Bediener.Finde(Of ListBox)(frm, "lstZusammenfassung").Items.Cast(Of String))
+            Assert.DoesNotContain("Sichern auf einem FTP Server", Bediener.Finde(Of ListBox)(frm, "lstZusammenfassung").Items.Cast(Of String))
+
+            ' "Speichern", then cancelled: no configuration is written.
+            Bediener.Finde(Of Button)(frm, "cmdSaveConfig").PerformClick()
+            Assert.False(File.Exists(sKonfiguration))
+            Assert.False(oBediener.Abgelaufen)
+        End Using
+    End Sub
+
+    ''' <summary>The unattended walk (frmBackup.Verbose) whose step 1 finds no client selected, on a
+    ''' thread of its own so that a walk that never ends fails the test.</summary>
+    <Fact>
+    Public Sub UnattendedWalkEndsAtAStepWhoseCheckFails()
+        Assert.True(New WELROLOR.talvoFen.clsOption().SaveOptions())
+        Dim oWalk As New Threading.Thread(
+            Sub()
+                Using frm As New frmBackup
+                    frm.Verbose()
+                End Using
+            End Sub) With {.IsBackground = True}
+        oWalk.SetApartmentState(Threading.ApartmentState.STA)
+        oWalk.Start()
+        Assert.True(oWalk.Join(60000), "Der Assistent wiederholt den Schritt ohne Ende.")
+    End Sub
+
     <Fact>
     Public Sub WrongVaultPasswordIsShownAndTheWizardStaysOnItsStep()
         Dim sMeldung As String = ""

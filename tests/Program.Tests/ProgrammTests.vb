@@ -38,6 +38,29 @@ Public Class ProgrammTests
         Assert.Contains("nicht über die erforderliche Lizenz verfügen", sLog)
     End Sub
 
+    ' A job whose target folder is missing stops with an error, which goes to the event log (Mono
+    ' keeps it in files of the folder that MONO_EVENTLOG_TYPE names).
+    <Fact>
+    Public Sub UnattendedRunThatFailsRecordsItsErrorInTheEventLog()
+        Dim sFehlt As String = Path.Combine(StandIn.NewFolder(), "fehlt")
+        Dim sJob As String = Path.Combine(StandIn.NewFolder(), "Auftrag.buj")
+        With New WELROLOR.Backup.clsBackup(StandIn.NewFolder()).Config
+            .OnDisk = True
+            .BackupPath = Path.Combine(sFehlt, "Sicherung.zip")
+            .X5Catalogs.Add(1)
+            Assert.True(.SaveOptions(Path.GetDirectoryName(sJob), "Auftrag.buj"))
+        End With
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & StandIn.NewFolder())
+        Try
+            Starte("/verbose config=" & sJob)
+            Using oLog As New EventLog("Application")
+                Assert.Contains(oLog.Entries.Cast(Of EventLogEntry), Function(x) x.EntryType = EventLogEntryType.Error AndAlso x.Message.Contains(sFehlt))
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", Nothing)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub RegistryBrowserListsTheHivesAndOpensAKey()
         Using oKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\ProgramTests\Schluessel")

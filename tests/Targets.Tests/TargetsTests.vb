@@ -132,6 +132,36 @@ Public Class TargetsTests
     End Sub
 
     <Fact>
+    Public Sub FtpBrowserWithFilesReturnsTheArchiveChosenLast()
+        Dim sOrdner As String = NeuerOrdner()
+        Dim sDir As String = StandIn.NewFolder()
+        Dim ofc As New clsFTP(Server, User, Passwort, 21, "/")
+        For Each sName As String In {"a.zip", "b.zip"}
+            File.WriteAllText(Path.Combine(sDir, sName), "Sicherung")
+            ofc.AddFileToUpload(sName, sName, "/users/x5ftp/" & sOrdner, sDir & "\")
+        Next
+        Assert.True(ofc.DoFileEvents(False) <> 0, String.Join(Environment.NewLine, ofc.Errors))
+        Dim oBackup As WELROLOR.Backup.clsBackup = NewBackup(Server, User, Passwort)
+        Using oParent As New Form, oBrowser As New WELROLOR.Datensicherungsassistent.frmftpBrowser
+            Dim lst As ListBox = CType(oBrowser.Controls.Find("lstDirectorys", True).Single(), ListBox)
+            AddHandler oBrowser.Shown,
+                Sub()
+                    ' In the folder the user clicks one archive, then the other.
+                    For Each sName As String In {"users", "x5ftp", sOrdner, "a.zip", "b.zip"}
+                        lst.SelectedItem = sName
+                    Next
+                    CType(oBrowser.Controls.Find("cmdOK", True).Single(), Button).PerformClick()
+                End Sub
+
+            Assert.Equal("/users/x5ftp/" & sOrdner & "/b.zip", oBrowser.ShowDialog(oParent, oBackup, True))
+        End Using
+        For Each sName As String In {"a.zip", "b.zip"}
+            Assert.True(oBackup.FTPDeleteFile("/users/x5ftp/" & sOrdner & "/" & sName))
+        Next
+        OrdnerEntfernen(sOrdner)
+    End Sub
+
+    <Fact>
     Public Sub BackupUploadsIntoTheVaultFolder()
         ' 015: the vault account's folder /users/<user>/ on backup3.datentresor.example.
         Dim sArchiv As String = Archiv()
