@@ -40,7 +40,7 @@ Public Class frmBackup
     ''' </summary>
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         TabControl1.Visible = False
-        ShowContent(0, True)
+        ShowContent(0)
         moBackup = New clsBackup(Application.StartupPath)
         If Not GetCommand("config") = "" Then
             LoadConfig(GetCommand("config"))
@@ -105,7 +105,7 @@ Public Class frmBackup
     ''' stays hidden and only holds the pages. Controls now in gpContent go back to the page shown
     ''' until now (ischrittbefore), also when the step jumps over pages.
     ''' </summary>
-    Private Sub ShowContent(ByVal iSchritt As Integer, Optional ByVal forward As Boolean = True)
+    Private Sub ShowContent(ByVal iSchritt As Integer)
         If TabControl1.TabCount >= iSchritt Then
             gpContent.Text = TabControl1.TabPages(iSchritt).Text
             Dim index As Integer
@@ -147,7 +147,7 @@ Public Class frmBackup
             End If
 
         End If
-        ShowContent(miSchritt, False)
+        ShowContent(miSchritt)
 
 
     End Sub
@@ -164,7 +164,7 @@ Public Class frmBackup
                 miSchritt += 1
             End If
 
-            ShowContent(miSchritt, True)
+            ShowContent(miSchritt)
 
         End If
 

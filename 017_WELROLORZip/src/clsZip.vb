@@ -539,12 +539,9 @@ Public Class clsZip
                                 End If
                             ElseIf tmp.IsFile = True Then
                                 Try
-                                    ' FastZip takes the third argument as a name filter of regular
-                                    ' expressions separated by ";", so the entry name is escaped,
-                                    ' ";" too, and anchored to match this entry alone. Entries
-                                    ' answered No are left as they are. Each call opens the archive
-                                    ' file again.
-                                    If arNotPorcessetFiles Is Nothing OrElse arNotPorcessetFiles.Contains(tmp.Name) = False Then zpUp.ExtractZip(Zipfile, New IO.FileInfo(DestinationFolder & "\" & FlObj.Name).Directory.ToString, "^" & System.Text.RegularExpressions.Regex.Escape(tmp.Name).Replace(";", "\;") & "$")
+                                    ' The filter matches this entry alone. Entries answered No are
+                                    ' left as they are. Each call opens the archive file again.
+                                    If arNotPorcessetFiles Is Nothing OrElse arNotPorcessetFiles.Contains(tmp.Name) = False Then zpUp.ExtractZip(Zipfile, New IO.FileInfo(DestinationFolder & "\" & FlObj.Name).Directory.ToString, EntryFilter(tmp.Name))
                                 Catch ex As Exception
                                     Throw ex
                                 End Try
@@ -663,10 +660,9 @@ Public Class clsZip
                                         End If
                                         FlObj = New IO.FileInfo(tmp.Name)
                                         zpUp.Password = mstrPW
-                                        ' The entry name is passed escaped and anchored as the
-                                        ' filter, so it matches this entry alone. Entries answered
-                                        ' No are left as they are.
-                                        If arNotPorcessetFiles Is Nothing OrElse arNotPorcessetFiles.Contains(tmp.Name) = False Then zpUp.ExtractZip(Zipfile, New IO.FileInfo(Destinationfolder & "\" & FlObj.Name).Directory.ToString, "^" & System.Text.RegularExpressions.Regex.Escape(tmp.Name).Replace(";", "\;") & "$")
+                                        ' The filter matches this entry alone. Entries answered No
+                                        ' are left as they are.
+                                        If arNotPorcessetFiles Is Nothing OrElse arNotPorcessetFiles.Contains(tmp.Name) = False Then zpUp.ExtractZip(Zipfile, New IO.FileInfo(Destinationfolder & "\" & FlObj.Name).Directory.ToString, EntryFilter(tmp.Name))
                                         FilesAllreadyCompressed += tmp.CompressedSize
                                     End If
                                 Next
@@ -792,6 +788,15 @@ Public Class clsZip
             RaiseEvent EndProgress(sucess)
         End Try
         Return arReturn
+    End Function
+
+    ''' <summary>
+    ''' FastZip's name filter for one entry. FastZip reads its filter as regular expressions
+    ''' separated by ";", so the entry name is escaped, ";" too, and anchored: "C++ a;b.txt" gives
+    ''' "^C\+\+\ a\;b\.txt$".
+    ''' </summary>
+    Private Shared Function EntryFilter(ByVal sEntry As String) As String
+        Return "^" & System.Text.RegularExpressions.Regex.Escape(sEntry).Replace(";", "\;") & "$"
     End Function
 
     ''' <summary>
