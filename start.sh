@@ -10,10 +10,10 @@
 set -e
 ROOT="$(cd "$(dirname "$0")" && pwd)"
 STATE="${X5_STATE:-$HOME/.x5assistent}"
-OUT="$ROOT/007_WELROLORDatensicherungsassistent/src/bin/Debug/net48"
+OUT="$ROOT/WELROLOR.Datensicherungsassistent/bin/Debug/net48"
 
 # The program, and the X5 stand-in (stubs/X5), which CreateObject finds in the program's folder.
-dotnet build -nologo -v q "$ROOT/007_WELROLORDatensicherungsassistent/src/WELROLORDatensicherungsassistent.vbproj" >/dev/null
+dotnet build -nologo -v q "$ROOT/WELROLOR.Datensicherungsassistent/WELROLORDatensicherungsassistent.vbproj" >/dev/null
 dotnet build -nologo -v q "$ROOT/stubs/X5/X5Stub.vbproj" >/dev/null
 cp "$ROOT/stubs/X5/bin/Debug/net48/X5Stub.dll" "$OUT/"
 
