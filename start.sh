@@ -1,5 +1,5 @@
 #!/bin/bash
-# Starts the WELROLOR X5 Datensicherungsassistent (007) on this Linux machine under Mono, with
+# Starts the WELROLOR X5 Datensicherungsassistent on this Linux machine under Mono, with
 # stand-ins for what Windows and X5 would provide. Arguments go to the program:
 #   ./start.sh                       backup wizard
 #   ./start.sh /restore              restore

@@ -1,4 +1,4 @@
-// Stand-in for the type libraries that the X5 interop declarations (008 IxvaBex, 013 LorveLio) name
+// Stand-in for the type libraries that the X5 interop declarations (IxvaBex, LorveLio) name
 // but that can't be had here: ADODB (Microsoft ActiveX Data Objects), VBA (Visual Basic for
 // Applications) and SQLDMO (SQL Distributed Management Objects). Only the names used by those
 // declarations are declared; they carry no members. Enum values are ADO's own.

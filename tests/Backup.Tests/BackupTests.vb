@@ -1,5 +1,5 @@
-' Runs clsBackup as the program (007) joins it: 015's WELROLOR.Backup.clsBackup, and 001's
-' WELROLOR.talvoFen.clsBackup for the archive itself (015 stops at its licence check, key 5650).
+' Runs clsBackup as the program joins it: WELROLOR.Backup.clsBackup, and WELROLOR.talvoFen's
+' WELROLOR.talvoFen.clsBackup for the archive itself (WELROLOR.Backup stops at its licence check, key 5650).
 ' Needs MONO_IOMAP=all (the code joins paths with "\") and the X5 stand-in (stubs/X5).
 Imports WELROLOR.Zip
 

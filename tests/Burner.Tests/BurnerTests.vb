@@ -1,6 +1,6 @@
 Imports WELROLOR.Tools.Burner
 
-' clsBurner driven as 015's clsBackup drives it, over the MCDBControl stand-in (recorders are folders
+' clsBurner driven as WELROLOR.Backup.clsBackup drives it, over the MCDBControl stand-in (recorders are folders
 ' under MCDB_RECORDERS, a disc is the folder "disc" in a recorder's folder).
 Public Class BurnerTests
     Implements IDisposable

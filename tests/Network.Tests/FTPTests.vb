@@ -1,5 +1,5 @@
 ' Needs the FTP server of .ci/ftp/start.sh (vsftpd on 127.0.0.1:21, user x5ftp) and MONO_IOMAP=all.
-' Calls clsFTP the way clsBackup (001/015) does: host, user, password, port 21, folder "/".
+' Calls clsFTP the way clsBackup (WELROLOR.talvoFen, WELROLOR.Backup) does: host, user, password, port 21, folder "/".
 Public Class FTPTests
     Private Const Server As String = "ftp://127.0.0.1"
     Private Const User As String = "x5ftp"

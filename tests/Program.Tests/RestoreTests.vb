@@ -1,4 +1,4 @@
-' The restore (/restore): frmRestore driving 015's clsBackup, on the X5 stand-in (stubs/X5) and the
+' The restore (/restore): frmRestore driving WELROLOR.Backup.clsBackup, on the X5 stand-in (stubs/X5) and the
 ' stand-in for Windows' "net" command (stubs/net on PATH). Needs MONO_IOMAP=all and a display.
 Imports WELROLOR.Datensicherungsassistent
 Imports WELROLOR.Backup.X5Backup
@@ -12,7 +12,7 @@ Public Class RestoreTests
     Private mAntwort As DialogResult = DialogResult.Yes
 
     ''' <summary>The backup of both clients with their documents and of one other folder, unencrypted,
-    ''' made by 001's backup.</summary>
+    ''' made by WELROLOR.talvoFen's backup.</summary>
     Private Function Archiv() As String
         Directory.CreateDirectory(Path.Combine(mRoot, "Belege", "Nord"))
         File.WriteAllText(Path.Combine(mRoot, "Belege", "Nord", "Auftrag 2.lst"), "Beleg")

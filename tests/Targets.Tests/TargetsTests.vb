@@ -1,7 +1,7 @@
-' The FTP and vault targets of the backup wizard (007 frmBackup steps 5 and 6), through 015's
-' WELROLOR.Backup.clsBackup as the program joins it. 015's BackItUp stops at its licence check, so
-' the archive comes from 001's BackItUp and is uploaded with clsFTP exactly as 015's BackItUp calls it;
-' 001's BackItUp (no licence check) also uploads into the vault itself.
+' The FTP and vault targets of the backup wizard (frmBackup steps 5 and 6), through
+' WELROLOR.Backup.clsBackup as the program joins it. Its BackItUp stops at its licence check, so
+' the archive comes from WELROLOR.talvoFen's BackItUp and is uploaded with clsFTP exactly as WELROLOR.Backup's BackItUp calls it;
+' WELROLOR.talvoFen's BackItUp (no licence check) also uploads into the vault itself.
 ' Needs the FTP server of .ci/ftp/start.sh (vsftpd on 127.0.0.1:21, user x5ftp), the /etc/hosts
 ' entries 127.0.0.1 backup3.datentresor.example and vault1.example, MONO_IOMAP=all and LANG=de_DE.UTF-8.
 Imports WELROLOR.Network.FTP
@@ -42,7 +42,7 @@ Public Class TargetsTests
         ofc.DoFileEvents(False)
     End Sub
 
-    ''' <summary>The archive of client 1 as 001's BackItUp writes it, in a folder of its own as dasi.zip.</summary>
+    ''' <summary>The archive of client 1 as WELROLOR.talvoFen's BackItUp writes it, in a folder of its own as dasi.zip.</summary>
     Private Shared Function Archiv() As String
         StandIn.X5Installation()
         Dim sDir As String = StandIn.NewFolder()
@@ -54,7 +54,7 @@ Public Class TargetsTests
         Return oBackup.Config.BackupPath
     End Function
 
-    ''' <summary>015's BackItUp, FTP and vault branch: the archive's name and the call of clsFTP.</summary>
+    ''' <summary>WELROLOR.Backup's BackItUp, FTP and vault branch: the archive's name and the call of clsFTP.</summary>
     Private Shared Function Hochladen(ByVal oConfig As WELROLOR.talvoFen.clsOption, ByVal sArchiv As String, ByVal blnTresor As Boolean) As String
         Dim sBackupCDName As String = WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetMandantenName(1)
         Dim sName As String = "Datensicherung_von_" & sBackupCDName & "_" & Now.Date.ToString.Replace(".", "_").Replace("00:00:00", "").Replace(" ", "") & ".zip"
@@ -163,7 +163,7 @@ Public Class TargetsTests
 
     <Fact>
     Public Sub BackupUploadsIntoTheVaultFolder()
-        ' 015: the vault account's folder /users/<user>/ on backup3.datentresor.example.
+        ' WELROLOR.Backup: the vault account's folder /users/<user>/ on backup3.datentresor.example.
         Dim sArchiv As String = Archiv()
         Dim oBackup As WELROLOR.Backup.clsBackup = NewBackup("", User, Passwort)
         Assert.True(oBackup.CheckWELROLORTresor())
@@ -172,7 +172,7 @@ Public Class TargetsTests
         Assert.Equal(New FileInfo(sArchiv).Length, CLng(oRow("length")))
         Assert.True(oBackup.FTPDeleteFile("/users/x5ftp/" & sName))
 
-        ' 001's BackItUp uploads itself, into the root of the account it found on vault1.example.
+        ' WELROLOR.talvoFen's BackItUp uploads itself, into the root of the account it found on vault1.example.
         Dim oTalvoFen As New WELROLOR.talvoFen.clsBackup(StandIn.NewFolder())
         oTalvoFen.Config.FTPUser = User
         oTalvoFen.Config.FTPPasswort = Passwort
