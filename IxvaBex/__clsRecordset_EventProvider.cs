@@ -22,7 +22,7 @@ namespace IxvaBex
             IConnectionPoint ppCP = null;
             Guid riid = new Guid(new byte[] { 0xcc, 0x63, 0xb2, 0x4f, 3, 0xa4, 0x20, 0x4f, 0x9f, 0xa1, 110, 0xbc, 0x6a, 200, 0x21, 0x35 });
             this.m_ConnectionPointContainer.FindConnectionPoint(ref riid, out ppCP);
-            this.m_ConnectionPoint = (IConnectionPoint)ppCP;
+            this.m_ConnectionPoint = ppCP;
             this.m_aEventSinkHelpers = new ArrayList();
         }
 

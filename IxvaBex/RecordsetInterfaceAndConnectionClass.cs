@@ -199,11 +199,7 @@ namespace IxvaBex
         [DispId(0x6003000C), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Struct)]
         public virtual extern object CommitTrans();
-        /// <summary>
-        /// This DispId is written in decimal, 1610809359, which equals 0x6003000F, so it fits
-        /// between IsTransaction (0x6003000E) and LastErrorMsg (0x60030010) like the other entries.
-        /// </summary>
-        [DispId(1610809359), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        [DispId(0x6003000F), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern bool ExecuteSQL([In, Out, MarshalAs(UnmanagedType.BStr)] ref string SQL);
         [DispId(0x60030007), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Interface)]
