@@ -1,13 +1,13 @@
 namespace LorveLio 
 {
 
-    internal sealed partial class __clsSQLServer_EventProvider : __clsSQLServer_Event, System.IDisposable {
-        /// <summary>
-        /// Bridges .NET event subscriptions onto one COM connection point of the wrapped object.
-        /// Each subscribed handler gets its own sink helper and its own Advise cookie. All event
-        /// kinds share one helper list and one connection point, so teardown waits until no
-        /// subscription of any kind remains.
-        /// </summary>
+    /// <summary>
+    /// Bridges .NET event subscriptions onto one COM connection point of the wrapped object.
+    /// Each subscribed handler gets its own sink helper and its own Advise cookie. All event
+    /// kinds share one helper list and one connection point, so teardown waits until no
+    /// subscription of any kind remains.
+    /// </summary>
+    internal sealed class __clsSQLServer_EventProvider : __clsSQLServer_Event, System.IDisposable {
         private System.Runtime.InteropServices.ComTypes.IConnectionPointContainer m_ConnectionPointContainer;
         private System.Collections.ArrayList m_aEventSinkHelpers;
         private System.Runtime.InteropServices.ComTypes.IConnectionPoint m_ConnectionPoint;
@@ -18,9 +18,9 @@ namespace LorveLio
         /// </summary>
         private void Init() {
             System.Runtime.InteropServices.ComTypes.IConnectionPoint pCP = null;
-            System.Guid g = new System.Guid(new byte[] {(byte)12, (byte)157, (byte)172, (byte)188, (byte)149, (byte)161, (byte)178, (byte)69, (byte)136, (byte)103, (byte)217, (byte)232, (byte)82, (byte)95, (byte)64, (byte)190});
-            m_ConnectionPointContainer.FindConnectionPoint(ref g, out pCP);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(pCP));
+            System.Guid riid = new System.Guid(new byte[] {12, 157, 172, 188, 149, 161, 178, 69, 136, 103, 217, 232, 82, 95, 64, 190});
+            m_ConnectionPointContainer.FindConnectionPoint(ref riid, out pCP);
+            this.m_ConnectionPoint = pCP;
             // A fresh list replaces the null that the last remove left behind.
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
@@ -59,8 +59,8 @@ namespace LorveLio
             lock(this) {
                 // Null means nothing of any kind is subscribed.
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsSQLServer_SinkHelper helper = ((__clsSQLServer_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         // Delegate Equals compares target and method. A new delegate built from
                         // the same method and instance therefore matches the one that was added.
@@ -79,7 +79,7 @@ namespace LorveLio
                                 this.m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }
-                            // Required: c was read before RemoveAt, so continuing the loop would
+                            // Required: count was read before RemoveAt, so continuing the loop would
                             // index past the shortened list.
                             break;
                         }
@@ -112,8 +112,8 @@ namespace LorveLio
         public void remove_ErrorMsg(__clsSQLServer_ErrorMsgEventHandler handler) {
             lock(this) {
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsSQLServer_SinkHelper helper = ((__clsSQLServer_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         if (((helper.m_ErrorMsgDelegate != null) 
                                     && (helper.m_ErrorMsgDelegate.Equals(handler) == true))) {
@@ -154,8 +154,8 @@ namespace LorveLio
         public void remove_OnStateChanged(__clsSQLServer_OnStateChangedEventHandler handler) {
             lock(this) {
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsSQLServer_SinkHelper helper = ((__clsSQLServer_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         if (((helper.m_OnStateChangedDelegate != null) 
                                     && (helper.m_OnStateChangedDelegate.Equals(handler) == true))) {
@@ -196,8 +196,8 @@ namespace LorveLio
         public void remove_StateMsg(__clsSQLServer_StateMsgEventHandler handler) {
             lock(this) {
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsSQLServer_SinkHelper helper = ((__clsSQLServer_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         if (((helper.m_StateMsgDelegate != null) 
                                     && (helper.m_StateMsgDelegate.Equals(handler) == true))) {
@@ -238,8 +238,8 @@ namespace LorveLio
         public void remove_RestartServerMsg(__clsSQLServer_RestartServerMsgEventHandler handler) {
             lock(this) {
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsSQLServer_SinkHelper helper = ((__clsSQLServer_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         if (((helper.m_RestartServerMsgDelegate != null) 
                                     && (helper.m_RestartServerMsgDelegate.Equals(handler) == true))) {
@@ -259,11 +259,6 @@ namespace LorveLio
             }
         }
         
-        /// <summary>
-        /// No connection point is looked up here; Init does that on the first subscription. Casting
-        /// a COM object queries it for IConnectionPointContainer and throws InvalidCastException if
-        /// the object lacks it.
-        /// </summary>
         // The event interface's events, routed to the add_/remove_ methods above.
         event __clsSQLServer_ProcessEventHandler __clsSQLServer_Event.Process { add { this.add_Process(value); } remove { this.remove_Process(value); } }
         event __clsSQLServer_ErrorMsgEventHandler __clsSQLServer_Event.ErrorMsg { add { this.add_ErrorMsg(value); } remove { this.remove_ErrorMsg(value); } }
@@ -271,6 +266,11 @@ namespace LorveLio
         event __clsSQLServer_StateMsgEventHandler __clsSQLServer_Event.StateMsg { add { this.add_StateMsg(value); } remove { this.remove_StateMsg(value); } }
         event __clsSQLServer_RestartServerMsgEventHandler __clsSQLServer_Event.RestartServerMsg { add { this.add_RestartServerMsg(value); } remove { this.remove_RestartServerMsg(value); } }
 
+        /// <summary>
+        /// No connection point is looked up here; Init does that on the first subscription. Casting
+        /// a COM object queries it for IConnectionPointContainer and throws InvalidCastException if
+        /// the object lacks it.
+        /// </summary>
         public __clsSQLServer_EventProvider(object container) {
             this.m_ConnectionPointContainer = ((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)(container));
         }
@@ -280,11 +280,11 @@ namespace LorveLio
         }
     }
 
-    internal sealed partial class __clsMandantenDialog_EventProvider : __clsMandantenDialog_Event, System.IDisposable {
-        /// <summary>
-        /// Same bridging scheme as the SQL server provider, for the dialog's events. It has its own
-        /// list and connection point, so its subscriptions never affect the other provider.
-        /// </summary>
+    /// <summary>
+    /// Same bridging scheme as the SQL server provider, for the dialog's events. It has its own
+    /// list and connection point, so its subscriptions never affect the other provider.
+    /// </summary>
+    internal sealed class __clsMandantenDialog_EventProvider : __clsMandantenDialog_Event, System.IDisposable {
         private System.Runtime.InteropServices.ComTypes.IConnectionPointContainer m_ConnectionPointContainer;
         private System.Collections.ArrayList m_aEventSinkHelpers;
         private System.Runtime.InteropServices.ComTypes.IConnectionPoint m_ConnectionPoint;
@@ -294,9 +294,9 @@ namespace LorveLio
         /// </summary>
         private void Init() {
             System.Runtime.InteropServices.ComTypes.IConnectionPoint pCP = null;
-            System.Guid g = new System.Guid(new byte[] {(byte)22, (byte)5, (byte)201, (byte)225, (byte)35, (byte)76, (byte)43, (byte)75, (byte)167, (byte)112, (byte)13, (byte)17, (byte)134, (byte)243, (byte)63, (byte)204});
-            m_ConnectionPointContainer.FindConnectionPoint(ref g, out pCP);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(pCP));
+            System.Guid riid = new System.Guid(new byte[] {22, 5, 201, 225, 35, 76, 43, 75, 167, 112, 13, 17, 134, 243, 63, 204});
+            m_ConnectionPointContainer.FindConnectionPoint(ref riid, out pCP);
+            this.m_ConnectionPoint = pCP;
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
         
@@ -327,8 +327,8 @@ namespace LorveLio
         public void remove_BeforeShowing(__clsMandantenDialog_BeforeShowingEventHandler handler) {
             lock(this) {
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsMandantenDialog_SinkHelper helper = ((__clsMandantenDialog_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         if (((helper.m_BeforeShowingDelegate != null) 
                                     && (helper.m_BeforeShowingDelegate.Equals(handler) == true))) {
@@ -342,7 +342,7 @@ namespace LorveLio
                                 this.m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }
-                            // Required because c was read before RemoveAt.
+                            // Required because count was read before RemoveAt.
                             break;
                         }
                     }
@@ -373,8 +373,8 @@ namespace LorveLio
         public void remove_BeforeProcessing(__clsMandantenDialog_BeforeProcessingEventHandler handler) {
             lock(this) {
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsMandantenDialog_SinkHelper helper = ((__clsMandantenDialog_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         if (((helper.m_BeforeProcessingDelegate != null) 
                                     && (helper.m_BeforeProcessingDelegate.Equals(handler) == true))) {
@@ -415,8 +415,8 @@ namespace LorveLio
         public void remove_AfterProcessing(__clsMandantenDialog_AfterProcessingEventHandler handler) {
             lock(this) {
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsMandantenDialog_SinkHelper helper = ((__clsMandantenDialog_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         if (((helper.m_AfterProcessingDelegate != null) 
                                     && (helper.m_AfterProcessingDelegate.Equals(handler) == true))) {
@@ -457,8 +457,8 @@ namespace LorveLio
         public void remove_BackupProgress(__clsMandantenDialog_BackupProgressEventHandler handler) {
             lock(this) {
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsMandantenDialog_SinkHelper helper = ((__clsMandantenDialog_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         if (((helper.m_BackupProgressDelegate != null) 
                                     && (helper.m_BackupProgressDelegate.Equals(handler) == true))) {
@@ -499,8 +499,8 @@ namespace LorveLio
         public void remove_BeforeSQL(__clsMandantenDialog_BeforeSQLEventHandler handler) {
             lock(this) {
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsMandantenDialog_SinkHelper helper = ((__clsMandantenDialog_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         if (((helper.m_BeforeSQLDelegate != null) 
                                     && (helper.m_BeforeSQLDelegate.Equals(handler) == true))) {
@@ -541,8 +541,8 @@ namespace LorveLio
         public void remove_AfterSQL(__clsMandantenDialog_AfterSQLEventHandler handler) {
             lock(this) {
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsMandantenDialog_SinkHelper helper = ((__clsMandantenDialog_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         if (((helper.m_AfterSQLDelegate != null) 
                                     && (helper.m_AfterSQLDelegate.Equals(handler) == true))) {
@@ -583,8 +583,8 @@ namespace LorveLio
         public void remove_OnErrorSQL(__clsMandantenDialog_OnErrorSQLEventHandler handler) {
             lock(this) {
                 if ((m_aEventSinkHelpers != null)) {
-                    int c = this.m_aEventSinkHelpers.Count;
-                    for (int index = 0; (index < c); index = (index + 1)) {
+                    int count = this.m_aEventSinkHelpers.Count;
+                    for (int index = 0; (index < count); index = (index + 1)) {
                         __clsMandantenDialog_SinkHelper helper = ((__clsMandantenDialog_SinkHelper)(this.m_aEventSinkHelpers[index]));
                         if (((helper.m_OnErrorSQLDelegate != null) 
                                     && (helper.m_OnErrorSQLDelegate.Equals(handler) == true))) {
