@@ -5,45 +5,45 @@ Public Class Form1
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim Registrykey As clsRegistry
         Dim Node As TreeNode, parentnode As TreeNode
-        Dim HKCU As String
+        Dim Subkey As String
 
         Registrykey = New clsRegistry
         ' Each hive becomes a top node with its first level of subkeys. Hive nodes carry no Tag
         ' and already have children, so clicks never reload them.
         Registrykey.LoadKey(clsRegistry.Registry.HKEY_CLASSES_ROOT, "\")
         parentnode = tvRegistry.Nodes.Add(Registrykey.Name)
-        For Each HKCU In Registrykey.Subkeys
-            Node = New TreeNode(HKCU)
-            Node.Tag = Registrykey.getpath + HKCU
+        For Each Subkey In Registrykey.Subkeys
+            Node = New TreeNode(Subkey)
+            Node.Tag = Registrykey.getpath + Subkey
             parentnode.Nodes.Add(Node)
         Next
         Registrykey.LoadKey(clsRegistry.Registry.HKEY_CURRENT_USER, "\")
         parentnode = tvRegistry.Nodes.Add(Registrykey.Name)
-        For Each HKCU In Registrykey.Subkeys
-            Node = New TreeNode(HKCU)
-            Node.Tag = Registrykey.getpath + HKCU
+        For Each Subkey In Registrykey.Subkeys
+            Node = New TreeNode(Subkey)
+            Node.Tag = Registrykey.getpath + Subkey
             parentnode.Nodes.Add(Node)
 
         Next
         Registrykey.LoadKey(clsRegistry.Registry.HKEY_LOCAL_MACHINE, "\")
         parentnode = tvRegistry.Nodes.Add(Registrykey.Name)
-        For Each HKCU In Registrykey.Subkeys
-            Node = New TreeNode(HKCU)
-            Node.Tag = Registrykey.getpath + HKCU
+        For Each Subkey In Registrykey.Subkeys
+            Node = New TreeNode(Subkey)
+            Node.Tag = Registrykey.getpath + Subkey
             parentnode.Nodes.Add(Node)
         Next
         Registrykey.LoadKey(clsRegistry.Registry.HKEY_USERS, "\")
         parentnode = tvRegistry.Nodes.Add(Registrykey.Name)
-        For Each HKCU In Registrykey.Subkeys
-            Node = New TreeNode(HKCU)
-            Node.Tag = Registrykey.getpath + HKCU
+        For Each Subkey In Registrykey.Subkeys
+            Node = New TreeNode(Subkey)
+            Node.Tag = Registrykey.getpath + Subkey
             parentnode.Nodes.Add(Node)
         Next
         Registrykey.LoadKey(clsRegistry.Registry.HKEY_CURRENT_CONFIG, "\")
         parentnode = tvRegistry.Nodes.Add(Registrykey.Name)
-        For Each HKCU In Registrykey.Subkeys
-            Node = New TreeNode(HKCU)
-            Node.Tag = Registrykey.getpath + HKCU
+        For Each Subkey In Registrykey.Subkeys
+            Node = New TreeNode(Subkey)
+            Node.Tag = Registrykey.getpath + Subkey
             parentnode.Nodes.Add(Node)
         Next
     End Sub

@@ -38,7 +38,7 @@ Public Class frmBackup
     ''' ShowContent(0) runs before moBackup exists. This works only because step 0 exits at once in
     ''' DoEventOnAssist.
     ''' </summary>
-    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmBackup_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         TabControl1.Visible = False
         ShowContent(0)
         moBackup = New clsBackup(Application.StartupPath)
@@ -58,11 +58,11 @@ Public Class frmBackup
     ''' run there.
     ''' </summary>
     Sub Verbose()
-        Me.frmMain_Load(Nothing, Nothing)
+        Me.frmBackup_Load(Nothing, Nothing)
         mblnVerbose = True
         Do While miSchritt < 9
             Dim iSchritt As Integer = miSchritt
-            Button1_Click(Nothing, Nothing)
+            cmdWeiter_Click(Nothing, Nothing)
             If miSchritt = iSchritt Then Exit Do
         Loop
     End Sub
@@ -133,7 +133,7 @@ Public Class frmBackup
         End If
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdzurueck.Click
+    Private Sub cmdzurueck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdzurueck.Click
         If miSchritt = 0 Then
 
         Else
@@ -152,7 +152,7 @@ Public Class frmBackup
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdWeiter.Click
+    Private Sub cmdWeiter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdWeiter.Click
 
 
         If CheckEingaben(miSchritt) Then
@@ -278,10 +278,10 @@ Public Class frmBackup
 
                 Case 2
                     'Laufwerke anzeigen
-                    Dim oe As String
-                    For Each oe In moBackup.BrowseDrive
-                        Dim DriveNode As New TreeNode(oe, 4, 4)
-                        DriveNode.Tag = oe
+                    Dim strDrive As String
+                    For Each strDrive In moBackup.BrowseDrive
+                        Dim DriveNode As New TreeNode(strDrive, 4, 4)
+                        DriveNode.Tag = strDrive
                         Me.tvFolder.Nodes.Add(DriveNode)
                     Next
 
@@ -302,9 +302,9 @@ Public Class frmBackup
                     'CD Recorder suchen
                     setProgressing(10, 100, "Suche nach Rekorder für Optische Medien", True)
                     Me.cmbRecorder.Items.Clear()
-                    Dim oe As String
-                    For Each oe In moBackup.CDREcorders
-                        Me.cmbRecorder.Items.Add(oe)
+                    Dim strRecorder As String
+                    For Each strRecorder In moBackup.CDREcorders
+                        Me.cmbRecorder.Items.Add(strRecorder)
                     Next
                     ' The saved index is applied only when the list is long enough. For example,
                     ' index 1 needs at least two recorders.
@@ -509,7 +509,7 @@ Public Class frmBackup
                 Else
                     MessageBox.Show("Bitte treffen Sie eine Auswahl!", "Wählen des Sicherungsmediums", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly, False)
                 End If
-                ' Tags 1 to 4 pick the target page, and Button1_Click adds one more. From step 3:
+                ' Tags 1 to 4 pick the target page, and cmdWeiter_Click adds one more. From step 3:
                 ' drive (1) gives 3 + 0 + 1 = 4, FTP (2) gives 5, vault (3) gives 6, optical (4)
                 ' gives 7. Without a choice the step stays.
                 If CheckEingaben Then
@@ -759,7 +759,7 @@ Public Class frmBackup
         ' checking a child checks the parent once all its siblings are checked. This runs on every
         ' mouse-up, so a click on a checked parent's label also re-checks its children. A click on
         ' empty space leaves Node as Nothing, and the resulting exception is swallowed.
-        Dim var As Boolean = False
+        Dim blnAllChecked As Boolean = False
         Try
 
 
@@ -783,12 +783,12 @@ Public Class frmBackup
                         For Each node In trView.HitTest(e.X, e.Y).Node.Parent.Nodes
                             If Not node.Checked Then
 
-                                var = False
+                                blnAllChecked = False
                                 Exit For
                             End If
-                            var = True
+                            blnAllChecked = True
                         Next
-                        trView.HitTest(e.X, e.Y).Node.Parent.Checked = var
+                        trView.HitTest(e.X, e.Y).Node.Parent.Checked = blnAllChecked
                     End If
                 End If
             End If
@@ -816,16 +816,16 @@ Public Class frmBackup
         Try
 
             If Not parentnode Is Nothing AndAlso Not Directorys Is Nothing Then
-                For Each folder In CType(Directorys, ArrayList)
+                For Each folder In Directorys
 
                     Dim FI As New IO.FileInfo(folder)
 
-                    Dim CheckedNode As New TreeNode(FI.Name, 3, 3)
-                    CheckedNode.Tag = FI.FullName
+                    Dim FolderNode As New TreeNode(FI.Name, 3, 3)
+                    FolderNode.Tag = FI.FullName
                     ' New subfolders take the parent's check mark, so a checked folder selects its
                     ' newly shown children.
-                    CheckedNode.Checked = parentnode.Checked
-                    parentnode.Nodes.Add(CheckedNode)
+                    FolderNode.Checked = parentnode.Checked
+                    parentnode.Nodes.Add(FolderNode)
 
 
                 Next
@@ -986,8 +986,8 @@ Public Class frmBackup
                 cmdGetFTPFolders.Enabled = False
                 cmdWeiter.Enabled = False
                 Dim ftpError As New Exception("FTP Verbindung konnte nicht hergestellt werden." & Environment.NewLine & "Prüfen Sie bitte Ihre Eingaben!")
-                Dim mo As New brabeDex.clsErrorHandler
-                mo.ShowError(Me, ftpError, 0, 0, MsgBoxStyle.OkOnly)
+                Dim Errorhandler As New brabeDex.clsErrorHandler
+                Errorhandler.ShowError(Me, ftpError, 0, 0, MsgBoxStyle.OkOnly)
             Else
                 txtFTPPath.Enabled = True
                 ' Setting "/" also sets Config.BackupPath through txtFTPPath_TextChanged.

@@ -20,7 +20,7 @@ Module modMain
     <STAThread()> _
     Public Sub Main()
 
-        test()
+        ListEnvironmentVariables()
 
         Dim owForm As System.Windows.Forms.Form = Nothing
         Dim blnOK As Boolean = False
@@ -186,7 +186,7 @@ Module modMain
 
     End Function
 
-    Private Function test()
+    Private Function ListEnvironmentVariables()
         On Error Resume Next
 
         Dim strText As String = ""
