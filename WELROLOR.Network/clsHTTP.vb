@@ -135,9 +135,9 @@ Public Class clsHTTP
                 ' into one entry. Lines end at carriage return.
                 For Each line As String In code
                     For Each c As Char In line
-                        If c <> Convert.ToChar(10) Then
+                        If c <> ControlChars.Lf Then
                             If result Is Nothing Then result = New ArrayList
-                            If c = Environment.NewLine Or c = Convert.ToChar(13) Then
+                            If c = Environment.NewLine Or c = ControlChars.Cr Then
                                 result.Add(temp)
                                 temp = ""
                             Else
@@ -239,7 +239,7 @@ Public Class clsHTTP
             str = str.Replace(" ", "%20")
             ' This runs after "<" is escaped, so the inserted "<br />" stays intact.
             str = str.Replace(Environment.NewLine, "<br />")
-            str = str.Replace(Convert.ToChar(34), "&quot")
+            str = str.Replace(ControlChars.Quote, "&quot")
             ' Entities are written without a trailing semicolon. ReplaceHTML2NonHTML expects
             ' exactly this form.
             str = str.Replace("ä", "&auml")
@@ -270,7 +270,7 @@ Public Class clsHTTP
             str = str.Replace("%20", " ")
             ' This runs after "&lt" is decoded, so only literal "<br />" tags become line breaks.
             str = str.Replace("<br />", Environment.NewLine)
-            str = str.Replace("&quot", Convert.ToChar(34))
+            str = str.Replace("&quot", ControlChars.Quote)
             str = str.Replace("&auml", "ä")
             str = str.Replace("&uuml", "ü")
             str = str.Replace("&ouml", "ö")

@@ -39,7 +39,7 @@ Public Class clsNetwork
             ElseIf blnRows AndAlso Not Char.IsWhiteSpace(strLine(0)) Then
                 Dim strName As String = Regex.Split(strLine.Trim, "\s{2,}")(0)
                 Dim strDetail As String = ""
-                If RunNet("share " & Q(strName), strDetail) = 0 Then
+                If RunNet("share " & Quote(strName), strDetail) = 0 Then
                     Dim arDetail() As String = strDetail.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
                     Dim arPath() As String = New Regex("\s{2,}").Split(arDetail(1).TrimEnd, 2)
                     dt.Rows.Add(strName, If(arPath.Length > 1, arPath(1), ""))
@@ -52,7 +52,7 @@ Public Class clsNetwork
     <Description("Gibt einen Ordner im Netzwerk frei")>
     Public Shared Sub ShareFolder(ByVal path As String, ByVal name As String, Optional ByVal remark As String = "")
         Dim strOut As String = ""
-        If RunNet("share " & name & "=" & Q(path) & If(remark = "", "", " /remark:" & Q(remark)), strOut) <> 0 Then
+        If RunNet("share " & name & "=" & Quote(path) & If(remark = "", "", " /remark:" & Quote(remark)), strOut) <> 0 Then
             ' Eine Freigabe, die schon genau so besteht (Name und Pfad), ist erledigt.
             If Not GetShared("").Rows.Cast(Of DataRow).Any(Function(r) String.Equals(CStr(r("Name")), name, StringComparison.OrdinalIgnoreCase) AndAlso CStr(r("Path")) = path) Then
                 Throw New Exception("net share " & name & ": " & strOut)
@@ -63,14 +63,14 @@ Public Class clsNetwork
     <Description("Entfernt eine Freigabe")>
     Public Shared Sub DeleteShare(ByVal name As String)
         Dim strOut As String = ""
-        If RunNet("share " & Q(name) & " /delete /y", strOut) <> 0 Then Throw New Exception("net share " & name & " /delete: " & strOut)
+        If RunNet("share " & Quote(name) & " /delete /y", strOut) <> 0 Then Throw New Exception("net share " & name & " /delete: " & strOut)
     End Sub
 
     <Description("Verbindet einen Laufwerksbuchstaben mit einer Freigabe")>
     Public Shared Sub MapNetworkDevice(ByVal letter As String, ByVal unc As String)
         Dim strOut As String = ""
         Dim strDevice As String = letter.TrimEnd(":"c, "\"c) & ":"
-        If RunNet("use " & strDevice & " " & Q(unc), strOut) <> 0 Then
+        If RunNet("use " & strDevice & " " & Quote(unc), strOut) <> 0 Then
             ' Ist der Buchstabe schon genau mit dieser Freigabe verbunden (net use listet es), ist das erledigt.
             Dim strList As String = ""
             RunNet("use", strList)
@@ -84,7 +84,7 @@ Public Class clsNetwork
     ''' Setzt ein Argument in Anführungszeichen. Unter Mono/Unix wird die Befehlszeile wie von einer Shell zerlegt
     ''' (\ in "..." ist dort ein Escape, UNC-Pfade verlören Backslashes), daher dort einfache Anführungszeichen.
     ''' </summary>
-    Private Shared Function Q(ByVal arg As String) As String
+    Private Shared Function Quote(ByVal arg As String) As String
         If Environment.OSVersion.Platform = PlatformID.Unix Then Return "'" & arg.Replace("'", "'\''") & "'"
         Return """" & arg & """"
     End Function

@@ -631,15 +631,15 @@ Namespace FTP
             ' on the server.
             Dim strFile As String = Guid.NewGuid.ToString
             Dim TempFileInfo As FileInfo = Nothing
-            Dim twXML As TextWriter
+            Dim twTempFile As TextWriter
             Try
                 ' Clears the error log, so Errors afterwards holds only the messages from this
                 ' check.
                 marErrors = Nothing
                 TempFileInfo = New FileInfo(Path.GetTempPath & "\" & strFile)
-                twXML = File.CreateText(TempFileInfo.FullName)
-                twXML.Write("Folge den weißen Hasen!")
-                twXML.Close()
+                twTempFile = File.CreateText(TempFileInfo.FullName)
+                twTempFile.Write("Folge den weißen Hasen!")
+                twTempFile.Close()
 
 
                 'Test Auflisten
@@ -712,7 +712,7 @@ Namespace FTP
                 Throw ex
             Finally
                 TempFileInfo = Nothing
-                twXML = Nothing
+                twTempFile = Nothing
                 GC.Collect()
             End Try
             Return blnSuccess
@@ -730,7 +730,7 @@ Namespace FTP
                     ' The third argument of Columns.Add is a column expression, not a default
                     ' value. Filesize is therefore computed as 0 for every row and cannot be
                     ' assigned.
-                    .Columns.Add("Filesize", GetType(Long), CStr(0))
+                    .Columns.Add("Filesize", GetType(Long), "0")
 
 
                 End With
@@ -748,10 +748,10 @@ Namespace FTP
             ' FTP used to download the file.
             '*FtpWebRequest* & *FtpWebResponse* Most of tasks relating to download are done by these two classes.
 
-            Dim strBytesReaded As Byte()
+            Dim bytBuffer As Byte()
             DownloadFile = FTPResults.Erfolgreich
-            Dim strTime1 As Double
-            Dim strTime2 As Double
+            Dim dblLastInterval As Double
+            Dim dblLastAdjust As Double
             Dim curReadedBytes As Long = 0
             Dim lngAllreadedBytes As Long = 0
             Dim lngCurread As Long = -1
@@ -821,10 +821,10 @@ Namespace FTP
                             'Run til Transfer is completed
                             Do While Not lngCurread = 0 Or mblnAbort
                                 'Writes !ByteBlock! bytes into ByteArray
-                                ReDim strBytesReaded(lngMaxByteBlock - 1)
-                                lngCurread = ReadStream.Read(strBytesReaded, 0, strBytesReaded.Length)
+                                ReDim bytBuffer(lngMaxByteBlock - 1)
+                                lngCurread = ReadStream.Read(bytBuffer, 0, bytBuffer.Length)
                                 If lngCurread >= 0 Then
-                                    fileStream.Write(strBytesReaded, 0, lngCurread)
+                                    fileStream.Write(bytBuffer, 0, lngCurread)
                                     lngAllreadedBytes += lngCurread
 
                                     sendProgress(lngAllreadedBytes, lngAll, "Download Datei " & remoteFile & " (" & String.Format("{0:00.00,}", (lngAll - lngAllreadedBytes) / 1024 / 1024) & "MB)")
@@ -835,22 +835,22 @@ Namespace FTP
                                     ' Adapts the block size once at least 1024 bytes have passed
                                     ' since the last adjustment. If this interval took longer than
                                     ' the previous one, the block grows by 512 bytes; if shorter,
-                                    ' it shrinks by 512. strTime2 starts at 0, so the first
+                                    ' it shrinks by 512. dblLastAdjust starts at 0, so the first
                                     ' interval spans the whole OA date: the block goes 1024 →
                                     ' 1536, then back to 1024 on the next adjustment.
                                     If lngReadedtimes >= 1024 Then
                                         'Anpassen der Datenmenge 
-                                        If strTime1 < Date.Now.ToOADate - strTime2 Then
+                                        If dblLastInterval < Date.Now.ToOADate - dblLastAdjust Then
                                             lngMaxByteBlock += 512
-                                        ElseIf strTime1 > Date.Now.ToOADate - strTime2 Then
+                                        ElseIf dblLastInterval > Date.Now.ToOADate - dblLastAdjust Then
                                             lngMaxByteBlock -= 512
                                         End If
                                         ' A block that has shrunk to 50 bytes or less restarts at
                                         ' 1024.
                                         If lngMaxByteBlock <= 50 Then lngMaxByteBlock = 1024
 
-                                        strTime1 = Date.Now.ToOADate - strTime2
-                                        strTime2 = Date.Now.ToOADate
+                                        dblLastInterval = Date.Now.ToOADate - dblLastAdjust
+                                        dblLastAdjust = Date.Now.ToOADate
                                         lngReadedtimes = 0
                                         ' Publishes the block size, which the time estimate uses
                                         ' as its divisor.
@@ -1141,11 +1141,11 @@ Namespace FTP
         End Function
         <Description("Hochladen der angegebenen Datei"), Category("FTP")>
         Private Function UploadFile(ByVal remoteFile As String, ByVal localfile As String) As FTPResults
-            Dim strBytesReaded As Byte()
+            Dim bytBuffer As Byte()
 
             'Upload prepare
-            Dim strTime1 As Double
-            Dim strTime2 As Double
+            Dim dblLastInterval As Double
+            Dim dblLastAdjust As Double
             ' Set users Credentials through network credential to Upload content to ftp server.
 
             Dim fileStream As FileStream
@@ -1200,15 +1200,15 @@ Namespace FTP
                             'Run til Transfer is completed
                             Do While Not lngCurread = 0 Or mblnAbort
                                 'Writes !ByteBlock! bytes into ByteArray
-                                ReDim strBytesReaded(lngMaxByteBlock - 1)
-                                lngCurread = fileStream.Read(strBytesReaded, 0, strBytesReaded.Length)
+                                ReDim bytBuffer(lngMaxByteBlock - 1)
+                                lngCurread = fileStream.Read(bytBuffer, 0, bytBuffer.Length)
                                 If lngCurread > 0 Then
                                     ' The request stream, and with it the STOR, is opened only
                                     ' after the first non-empty block has been read. A zero-length
                                     ' local file therefore sends nothing and still ends as
                                     ' Erfolgreich.
                                     If ftpStream Is Nothing Then ftpStream = ftp.GetRequestStream()
-                                    ftpStream.Write(strBytesReaded, 0, CInt(lngCurread))
+                                    ftpStream.Write(bytBuffer, 0, CInt(lngCurread))
 
                                     ' Reports the byte count before this block is added, so the
                                     ' progress value trails by one block.
@@ -1227,10 +1227,10 @@ Namespace FTP
                                         ' upload.
                                         If File.Exists(clsPath.WELROLORLog & "\terraftplog.log") Then
 
-                                            Dim swXML As StreamWriter = New StreamWriter(clsPath.WELROLORLog & "\terraftplog.log", True)
+                                            Dim swLog As StreamWriter = New StreamWriter(clsPath.WELROLORLog & "\terraftplog.log", True)
 
-                                            swXML.WriteLine(DateTime.Now & " " & fileStream.Length & "/ " & lngAllreadedBytes & "(" & clsMath.GetReadableSize(lngAllreadedBytes, 1024, clsMath.eUmwandlungspraefix.Automatisch) & ")  Block:" & lngCurread & "Bytes | dauer ca. " & TimeRemain & " LastData (" & strBytesReaded.Length & ")")
-                                            swXML.Close()
+                                            swLog.WriteLine(DateTime.Now & " " & fileStream.Length & "/ " & lngAllreadedBytes & "(" & clsMath.GetReadableSize(lngAllreadedBytes, 1024, clsMath.eUmwandlungspraefix.Automatisch) & ")  Block:" & lngCurread & "Bytes | dauer ca. " & TimeRemain & " LastData (" & bytBuffer.Length & ")")
+                                            swLog.Close()
                                         End If
                                     Catch ex As Exception
 
@@ -1238,17 +1238,17 @@ Namespace FTP
 
                                     If lngReadedtimes >= 1024 Then
                                         'Anpassen der Datenmenge 
-                                        If strTime1 < Date.Now.ToOADate - strTime2 Then
+                                        If dblLastInterval < Date.Now.ToOADate - dblLastAdjust Then
                                             lngMaxByteBlock += 512
-                                        ElseIf strTime1 > Date.Now.ToOADate - strTime2 Then
+                                        ElseIf dblLastInterval > Date.Now.ToOADate - dblLastAdjust Then
                                             lngMaxByteBlock -= 512
                                         End If
                                         If lngMaxByteBlock <= 50 Then lngMaxByteBlock = 1024
                                         ' Uploads also restart at 1024 once the block would exceed
                                         ' 512 KB (524,288 bytes).
                                         If lngMaxByteBlock > 512 * 1024 Then lngMaxByteBlock = 1024
-                                        strTime1 = Date.Now.ToOADate - strTime2
-                                        strTime2 = Date.Now.ToOADate
+                                        dblLastInterval = Date.Now.ToOADate - dblLastAdjust
+                                        dblLastAdjust = Date.Now.ToOADate
                                         mintByteBlock = lngMaxByteBlock
                                         lngReadedtimes = 0
 
@@ -1467,7 +1467,7 @@ Namespace FTP
             Dim strStufen As String = ""
             ParseFileList = New ArrayList()
 
-            Dim CurrentHasFiletype As String = ""
+            Dim CurrentFiletypeField As String = ""
             Dim CurrentDateField As String = ""
             Dim CurrentLengthField As String = ""
             Dim strCurrentName As String = ""
@@ -1481,15 +1481,13 @@ Namespace FTP
                     arValues = New ArrayList
                     'Wir greifen hier einmal das Linux Muster auf
                     If s.Split(" "c)(0).Length = 10 Then
-                        CurrentHasFiletype = s.Split(" "c)(0)
+                        CurrentFiletypeField = s.Split(" "c)(0)
                         strCurrentName = ""
                         For Each c As Char In s
-                            'Ersetzung_1
                             If Not c = " " Then
                                 strCurrentName &= c
                             ElseIf strCurrentName <> "" Then
                                 lngPos += 1
-                                'Ersetzung_1_1
                                 If lngPos = 5 Then
                                     If clsVB6.IsNumeric(strCurrentName) Then
                                         CurrentLengthField = strCurrentName
@@ -1497,13 +1495,12 @@ Namespace FTP
                                 End If
 
 
-                                'Ersetzung_1_2
                                 If strCurrentName.Contains("-") Then
                                     ' A token containing "-" and made only of permission letters
                                     ' replaces the type field. If its first character is "d", the
                                     ' entry is marked as a directory below.
                                     If strCurrentName.Replace("-", "").Replace("r", "").Replace("w", "").Replace("x", "").Replace("s", "").Replace("l", "").Replace("c", "").Replace("b", "").Replace("s", "").Replace("p", "").Length = 0 Then
-                                        CurrentHasFiletype = strCurrentName
+                                        CurrentFiletypeField = strCurrentName
                                     End If
                                 End If
 
@@ -1607,7 +1604,7 @@ Namespace FTP
                             ParseFileList.Add("file")
                         End If
                     Else
-                        If CurrentHasFiletype.StartsWith("d") Then
+                        If CurrentFiletypeField.StartsWith("d") Then
                             ParseFileList.Add("directory")
                         Else
                             ParseFileList.Add("file")
@@ -1654,7 +1651,7 @@ Namespace FTP
             ' Any error, including an exception thrown by a progress handler, is skipped, so
             ' reporting never stops a transfer.
             On Error Resume Next
-            Dim lngPercent As Double
+            Dim dblPercent As Double
             Dim strTempend As String = ""
             Static strTemp As String
             Static lngCount As Integer
@@ -1679,7 +1676,7 @@ Namespace FTP
             End If
             ' With a maximum of 0 the percentage stays 0, and no division takes place.
             If maximum <> 0 Then
-                lngPercent = ((value * 100) / maximum)
+                dblPercent = ((value * 100) / maximum)
             End If
 
             ' Values above 65535 are rescaled to 0..100 so they fit the Integer parameters of
@@ -1687,10 +1684,10 @@ Namespace FTP
             ' Percent 25.
             If maximum > 65535 Then
                 maximum = 100
-                value = CInt(lngPercent)
+                value = CInt(dblPercent)
             End If
             strTempend = ""
-            RaiseEvent progress(value, maximum, lngPercent, text & strTempend, mblnAbort)
+            RaiseEvent progress(value, maximum, dblPercent, text & strTempend, mblnAbort)
         End Sub
 
         Private Function GetLocalFileSize(ByVal sfile As String) As Long
