@@ -493,9 +493,8 @@ Public Class clsZip
                         If IO.File.Exists(DestinationFolder & "\" & tmp.Name) = True Then
                             AddLog("-- " & eError.ZipFile_exists & ":" & DestinationFolder & "\" & FlObj.Name)
                             ' An earlier answer ending in _AllFiles suppresses the Message event
-                            ' for every later conflict and is reused as it stands. The literal
-                            ' code is the same value as eError.ZipFile_exists.
-                            If Not (UeberUser = eZipUserResponse.Abort_AllFiles Or UeberUser = eZipUserResponse.No_AllFiles Or UeberUser = eZipUserResponse.Retry_AllFiles Or UeberUser = eZipUserResponse.Yes_AllFiles) Then RaiseEvent Message(tmp.Name, 101400000001, UeberUser)
+                            ' for every later conflict and is reused as it stands.
+                            If Not (UeberUser = eZipUserResponse.Abort_AllFiles Or UeberUser = eZipUserResponse.No_AllFiles Or UeberUser = eZipUserResponse.Retry_AllFiles Or UeberUser = eZipUserResponse.Yes_AllFiles) Then RaiseEvent Message(tmp.Name, eError.ZipFile_exists, UeberUser)
                             AddLog("->User: " & UeberUser & "(" & DestinationFolder & "\" & FlObj.Name & ")")
                             Select Case UeberUser
                                 Case eZipUserResponse.Yes
@@ -629,7 +628,7 @@ Public Class clsZip
                                     AddLog("-" & Destinationfolder & "\" & FlObj.Name)
                                     If IO.File.Exists(Destinationfolder & "\" & tmp.Name) = True Then
                                         AddLog("-- " & eError.ZipFile_exists & ":" & Destinationfolder & "\" & FlObj.Name)
-                                        If Not (UeberUser = eZipUserResponse.Abort_AllFiles Or UeberUser = eZipUserResponse.No_AllFiles Or UeberUser = eZipUserResponse.Retry_AllFiles Or UeberUser = eZipUserResponse.Yes_AllFiles) Then RaiseEvent Message(tmp.Name, 101400000001, UeberUser)
+                                        If Not (UeberUser = eZipUserResponse.Abort_AllFiles Or UeberUser = eZipUserResponse.No_AllFiles Or UeberUser = eZipUserResponse.Retry_AllFiles Or UeberUser = eZipUserResponse.Yes_AllFiles) Then RaiseEvent Message(tmp.Name, eError.ZipFile_exists, UeberUser)
                                         AddLog("->User: " & UeberUser & "(" & Destinationfolder & "\" & FlObj.Name & ")")
                                         Select Case UeberUser
                                             Case eZipUserResponse.Yes
@@ -808,40 +807,40 @@ Public Class clsZip
         Dim einheiten As Integer = 0
         Dim returnstring As String = "N.A."
         'Returnvalue
-        Dim intsize As Double = 0
+        Dim dblSize As Double = 0
         'Temporäre Variable
         Dim abrechnung As Double = 1024
         'Wieviel Byte haben 1024 G/M/K/B
 
         einheiten = 0
-        intsize = size
-        If intsize <> 0 Then
+        dblSize = size
+        If dblSize <> 0 Then
             ' Negative sizes leave this loop at once and are shown in bytes.
-            Do Until intsize <> 0 And intsize < 1024
+            Do Until dblSize <> 0 And dblSize < 1024
                 einheiten += 1
-                intsize = intsize / abrechnung
+                dblSize = dblSize / abrechnung
             Loop
         End If
 
         Select Case einheiten
             Case 0
-                returnstring = Math.Round(CDec(intsize), 2).ToString & " " & "Byte"
+                returnstring = Math.Round(CDec(dblSize), 2).ToString & " " & "Byte"
             Case 1
-                returnstring = Math.Round(CDec(intsize), 2).ToString & " " & "KB"
+                returnstring = Math.Round(CDec(dblSize), 2).ToString & " " & "KB"
             Case 2
-                returnstring = Math.Round(CDec(intsize), 2).ToString & " " & "MB"
+                returnstring = Math.Round(CDec(dblSize), 2).ToString & " " & "MB"
             Case 3
-                returnstring = Math.Round(CDec(intsize), 2).ToString & " " & "GB"
+                returnstring = Math.Round(CDec(dblSize), 2).ToString & " " & "GB"
             Case 4
-                returnstring = Math.Round(CDec(intsize), 2).ToString & " " & "TB"
+                returnstring = Math.Round(CDec(dblSize), 2).ToString & " " & "TB"
             Case 5
-                returnstring = Math.Round(CDec(intsize), 2).ToString & " " & "PB"
+                returnstring = Math.Round(CDec(dblSize), 2).ToString & " " & "PB"
             Case 6
-                returnstring = Math.Round(CDec(intsize), 2).ToString & " " & "EB"
+                returnstring = Math.Round(CDec(dblSize), 2).ToString & " " & "EB"
             Case 7
-                returnstring = Math.Round(CDec(intsize), 2).ToString & " " & "ZB"
+                returnstring = Math.Round(CDec(dblSize), 2).ToString & " " & "ZB"
             Case 8
-                returnstring = Math.Round(CDec(intsize), 2).ToString & " " & "YB"
+                returnstring = Math.Round(CDec(dblSize), 2).ToString & " " & "YB"
         End Select
         Return returnstring
     End Function
