@@ -285,8 +285,8 @@ Public Class clsLanguage
                     TranslateControl(Node, Revert, ignoreText)
                 Next
             ElseIf control.ToString = "miroTra.calriNix" Then
-                CType(control, System.Object).text = GetTextFromVar(CType(control, System.Object).text, Revert)
-                For Each item In CType(control, System.Object).Controls
+                control.text = GetTextFromVar(control.text, Revert)
+                For Each item In control.Controls
                     TranslateControl(item, Revert, ignoreText)
                 Next
             End If
@@ -355,7 +355,6 @@ Public Class clsLanguage
     ''' <returns>The Text</returns>
     ''' <remarks></remarks>
     Private Function GetTextFromVar(ByVal Variablename As String, Optional ByVal Revert As Boolean = False) As String
-        Dim tbl As DataTable = Nothing
         Dim ret As String = ""
         Try
             If Not odtLanguage Is Nothing Then

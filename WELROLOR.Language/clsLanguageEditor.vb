@@ -25,8 +25,6 @@ Friend Class clsLanguageEditor
 
     Public Function NewLanguageFile() As DataTable
         Dim odt As DataTable = Nothing
-        Dim intCounter As Integer = 0
-        Dim strSavefile As String = ""
         Try
             ' When german.lng exists in the standard folder, its texts become the template and are
             ' written straight away to "englisch.lng", resolved against the current directory.
@@ -185,7 +183,6 @@ Friend Class clsLanguageEditor
     End Function
 
     Public Function SaveFile(ByVal str As String) As Boolean
-        Dim strList As ArrayList = Nothing
         Dim blnLngEnding As Boolean = False
         Try
             If Me.modtLanguage Is Nothing Then
