@@ -301,7 +301,6 @@ Public Class clsPath
     <DescriptionAttribute("Prüfen der Versionsnummer einer Datei")> _
     Public Shared Function CheckFileVersion(ByVal Datei As String, ByVal minMajor As Integer, ByVal minMinor As Integer, ByVal minRevisor As Integer, ByVal minPrivate As Integer) As eFileState
         Dim pFileInfo As System.IO.FileInfo = Nothing
-        Dim pOK As Boolean = False
         Dim pFound As Boolean = False
 
         Dim pVInfo As System.Diagnostics.FileVersionInfo
@@ -449,14 +448,10 @@ Public Class clsPath
     <DescriptionAttribute("Setzten von Rechten auf einem Ordner")> _
         Public Shared Function SetDirectoryRights(ByVal Path As String, ByVal User As String, ByVal FileSystemRight As FileSystemRights, ByVal AccessControlType As AccessControlType, Optional ByVal AddRule As Boolean = True) As Boolean
 
-        Dim pDone As Boolean = False
-        Dim pret As Boolean = False
-
         ' Throws before the ACL is read if the directory is missing or not accessible. The error
         ' number is in InnerException.Message.
         If Directory.Exists(Path) = False Then
-            Dim pexc As New Exception("Pfad nicht existent, oder es bestehen nicht die Rechte um auf diesen zuzugreifen.", New Exception(CStr(100900001)))
-            Throw pexc
+            Throw New Exception("Pfad nicht existent, oder es bestehen nicht die Rechte um auf diesen zuzugreifen.", New Exception(CStr(100900001)))
         End If
 
         Dim pDirInfo As New System.IO.DirectoryInfo(Path)
