@@ -486,7 +486,7 @@ Public Class clsBurner
             ' Prüfe ob eine Disc eingelegt ist; ein ISO Image braucht keine
             If mblnISO OrElse moBurner.DiscIs Then
                 ' Prüfe ob genügend Speicher auf dem zu brennendem Medium ist
-                If mblnISO OrElse CType(mlngFilesLentgh, Double) <= (CType(moBurner.FreeBlocksOnDisc, Double) * 2048) Then
+                If mblnISO OrElse mlngFilesLentgh <= (CType(moBurner.FreeBlocksOnDisc, Double) * 2048) Then
                     AddLog("Benötigter Speicher: " & GetReadableSize(mlngFilesLentgh, 1024))
                     AddLog("Freier Speicher:" & GetReadableSize((CType(moBurner.FreeBlocksOnDisc, Double) * 2048), 1024))
                     ok = True
@@ -736,14 +736,14 @@ Public Class clsBurner
                 RaiseEvent Progressing(0, mintAktuaState, "Abbrechen, bitte warten...", False)
             ElseIf state = CS_GEN_SM_REFERENCES Then
                 mintAktuaState = CS_GEN_SM_REFERENCES
-                RaiseEvent Progressing(CType(((moBurner.SmartReferencesProgress * 100) / moBurner.SmartReferencesSize), Double), mintAktuaState, "setze Referenzen...", mblnAbort)
+                RaiseEvent Progressing((moBurner.SmartReferencesProgress * 100) / moBurner.SmartReferencesSize, mintAktuaState, "setze Referenzen...", mblnAbort)
             ElseIf state = CS_WRITING Then
                 mintAktuaState = CS_WRITING
                 ' For example, 500 blocks written of an ImageSize of 2000 reports 25.
-                RaiseEvent Progressing(CType(((moBurner.BlocksWritten * 100) / moBurner.ImageSize), Double), mintAktuaState, "kopiere Daten...", mblnAbort)
+                RaiseEvent Progressing((moBurner.BlocksWritten * 100) / moBurner.ImageSize, mintAktuaState, "kopiere Daten...", mblnAbort)
             ElseIf state = CS_VERIFYING Then
                 mintAktuaState = CS_VERIFYING
-                RaiseEvent Progressing(CType((moBurner.VerifyProgress * 100) / moBurner.VerifyDataSize, Double), mintAktuaState, "prüfe Daten...", mblnAbort)
+                RaiseEvent Progressing((moBurner.VerifyProgress * 100) / moBurner.VerifyDataSize, mintAktuaState, "prüfe Daten...", mblnAbort)
             End If
             ' Siehe ob es keinen Abbruch gibt
             If mblnAbort Then
