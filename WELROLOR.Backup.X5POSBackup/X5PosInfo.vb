@@ -124,7 +124,7 @@ Public Class X5PosInfo
                     ' line is ignored.
                     If s.Split("=").Length = 2 Then
                         If pos Is Nothing Then pos = New X5PosInfo
-                        Select Case s.Split("=")(0).ToString
+                        Select Case s.Split("=")(0)
                             Case "DBUser" : pos.DBUser = s.Split("=")(1)
                             Case "DBServerName" : pos.DBServerName = s.Split("=")(1)
                             Case "DBPath" : pos.DBPath = s.Split("=")(1)
@@ -159,7 +159,6 @@ Public Class X5PosInfo
         Dim arr As ArrayList = New ArrayList
         Dim pos As X5PosInfo
         Dim row As DataRow
-        Dim Count As Integer = 0
 
         _strWELROLORIniFile = IO.Path.Combine(WELROLOR.Tools.clsPath.GemeinsameDokumente, "WELROLOR\WELROLORDataConfig.ini")
         AddMessage("Ermittel installierte Kassensysteme")
@@ -174,13 +173,10 @@ Public Class X5PosInfo
             End Try
 
             If Not lst Is Nothing And lst.Count > 0 Then
-                Dim tmp As String
                 Dim name As String
                 Dim id As String
                 AddMessage(" - Konfigurationsdatei erfolgreich geladen")
-                Dim iteration As Integer = 0
                 For Each s As String In lst
-                    iteration += 1
                     ' Per-client keys are skipped here because LoadPosMandant reads them by id.
                     If s.ToLower.Contains("software\welrolor data gmbh\kasse") Then
                         'SKIP
