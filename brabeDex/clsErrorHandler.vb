@@ -105,7 +105,7 @@ Public Class clsErrorHandler
     <System.ComponentModel.Description("Ermitteln einer Eindeutigen Fehlernummer")> _
     Private Function GethResult(ByVal ex As Exception) As Long
         On Error Resume Next
-        Dim lngReturn As Long = CLng(0)
+        Dim lngReturn As Long = 0
         Dim blnReturn As Boolean = False
         lngReturn = System.Runtime.InteropServices.Marshal.GetHRForException(ex)
         Dim c As Char
@@ -139,8 +139,7 @@ Public Class clsErrorHandler
         Dim dr() As DataRow = mDT.Select("Fehlernr=" & lngErrCode, "Prio desc")
         If Not dr Is Nothing Then
             If dr.Length > 0 Then
-                Dim eType As Integer = CInt(dr(0).Item("schweregrad"))
-                Return eType
+                Return CInt(dr(0).Item("schweregrad"))
             End If
         End If
         Return eErrorSchwereGrad.undefiniert

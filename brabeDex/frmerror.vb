@@ -32,8 +32,8 @@ Public Class frmError
                                     ByVal modulexe As String, _
                                     ByVal buttonstyle As MsgBoxStyle,
                                     Optional ByVal parentform As Form = Nothing) As MsgBoxResult
-        Dim x As Integer = 2
-        Dim y As Integer = 0
+        Dim intButtonCount As Integer = 2
+        Dim intRowWidth As Integer = 0
         Dim ofrm As Form = Nothing ' Overlayformular
         Dim obut As Button = Nothing 'Steuerelement
 
@@ -73,11 +73,11 @@ Public Class frmError
             Select Case buttonstyle
                 Case MsgBoxStyle.AbortRetryIgnore 'Abbruch,wiederholen,Ignorieren
                     'Platz zwischen Controls (gemessen an Zwischenräumen)
-                    x = 3
-                    ' y is the row width and y / x is the step per button. For three buttons, y =
+                    intButtonCount = 3
+                    ' intRowWidth / intButtonCount is the step per button. For three buttons, intRowWidth =
                     ' 3*75 + 2*15 = 255, so the step is 85. The first button's right edge sits at
                     ' the form's centre and the next ones start 85 and 170 px further right.
-                    y = (x * BUTTENWIDTH) + ((x - 1) * 15)
+                    intRowWidth = (intButtonCount * BUTTENWIDTH) + ((intButtonCount - 1) * 15)
 
                     obut = New Button
                     obut.DialogResult = DialogResult.Abort
@@ -87,7 +87,7 @@ Public Class frmError
                     obut.Width = BUTTENWIDTH
                     obut.Height = BUTTONHEIGHT
                     'Steuerelement hinzufügen
-                    obut.Left = Me.Width / 2 - obut.Width + ((y / x) * 0)
+                    obut.Left = Me.Width / 2 - obut.Width + ((intRowWidth / intButtonCount) * 0)
                     AddHandler obut.Click, AddressOf buttonclick
                     Me.pnlControls.Controls.Add(obut)
 
@@ -99,7 +99,7 @@ Public Class frmError
                     obut.Width = BUTTENWIDTH
                     obut.Height = BUTTONHEIGHT
                     'Steuerelement hinzufügen
-                    obut.Left = Me.Width / 2 - obut.Width + ((y / x) * 1)
+                    obut.Left = Me.Width / 2 - obut.Width + ((intRowWidth / intButtonCount) * 1)
                     AddHandler obut.Click, AddressOf buttonclick
                     Me.pnlControls.Controls.Add(obut)
 
@@ -111,15 +111,15 @@ Public Class frmError
                     obut.Width = BUTTENWIDTH
                     obut.Height = BUTTONHEIGHT
                     'Steuerelement hinzufügen
-                    obut.Left = Me.Width / 2 - obut.Width + ((y / x) * 2)
+                    obut.Left = Me.Width / 2 - obut.Width + ((intRowWidth / intButtonCount) * 2)
                     AddHandler obut.Click, AddressOf buttonclick
                     Me.pnlControls.Controls.Add(obut)
 
 
                 Case MsgBoxStyle.OkOnly '"OK"
                     'Platz zwischen Controls (gemessen an Zwischenräumen)
-                    x = 1
-                    y = (x * BUTTENWIDTH) + ((x - 1) * 15)
+                    intButtonCount = 1
+                    intRowWidth = (intButtonCount * BUTTENWIDTH) + ((intButtonCount - 1) * 15)
 
                     obut = New Button
                     obut.DialogResult = DialogResult.OK
@@ -129,17 +129,17 @@ Public Class frmError
                     obut.Width = BUTTENWIDTH
                     obut.Height = BUTTONHEIGHT
                     'Steuerelement hinzufügen
-                    obut.Left = Me.Width / 2 - obut.Width + ((y / x) * 0)
+                    obut.Left = Me.Width / 2 - obut.Width + ((intRowWidth / intButtonCount) * 0)
                     AddHandler obut.Click, AddressOf buttonclick
                     Me.pnlControls.Controls.Add(obut)
 
 
                 Case MsgBoxStyle.YesNo 'Janein
                     'Platz zwischen Controls (gemessen an Zwischenräumen)
-                    x = 2
-                    ' Here y = 2*75 + 15 = 165, so the step is 82.5. Assigning that to Left rounds
+                    intButtonCount = 2
+                    ' Here intRowWidth = 2*75 + 15 = 165, so the step is 82.5. Assigning that to Left rounds
                     ' to an Integer.
-                    y = (x * BUTTENWIDTH) + ((x - 1) * 15)
+                    intRowWidth = (intButtonCount * BUTTENWIDTH) + ((intButtonCount - 1) * 15)
 
                     obut = New Button
                     obut.DialogResult = DialogResult.Yes
@@ -149,7 +149,7 @@ Public Class frmError
                     obut.Width = BUTTENWIDTH
                     obut.Height = BUTTONHEIGHT
                     'Steuerelement hinzufügen
-                    obut.Left = Me.Width / 2 - obut.Width + ((y / x) * 0)
+                    obut.Left = Me.Width / 2 - obut.Width + ((intRowWidth / intButtonCount) * 0)
                     AddHandler obut.Click, AddressOf buttonclick
                     Me.pnlControls.Controls.Add(obut)
 
@@ -161,7 +161,7 @@ Public Class frmError
                     obut.Width = BUTTENWIDTH
                     obut.Height = BUTTONHEIGHT
                     'Steuerelement hinzufügen
-                    obut.Left = Me.Width / 2 - obut.Width + ((y / x) * 1)
+                    obut.Left = Me.Width / 2 - obut.Width + ((intRowWidth / intButtonCount) * 1)
                     AddHandler obut.Click, AddressOf buttonclick
                     Me.pnlControls.Controls.Add(obut)
 
@@ -221,9 +221,8 @@ Public Class frmError
     Private Sub lblLink_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) _
       Handles lblLink.LinkClicked
 
-        Dim obj As Process
         ' Starting a URL opens it in the default browser through the shell.
-        obj = Process.Start(Me.mWELROLORLink)
+        Process.Start(Me.mWELROLORLink)
     End Sub
 
     'Versenden des Fehlbref...
