@@ -168,7 +168,7 @@ Public Class clsBackup
 
                             RaiseEvent Message("Bitte legen Sie in Beschreibbares Medium ins Laufwerk(" & moBurner.Recorders.Item(moConfig.CDRecorder) & ") ", intUserClick)
 
-                            If intUserClick <> 4 Then
+                            If intUserClick <> MsgBoxResult.Retry Then
                                 blnSuccefull = False
                                 Exit Do
                             Else
@@ -578,7 +578,7 @@ Public Class clsBackup
                     If System.IO.Directory.GetFiles(strDir, "*.lst").Length < 5 Then
                         GetPrintserverRoot = GetPrintserverRoot(strDir)
                     Else
-                        GetPrintserverRoot = strDir.ToString
+                        GetPrintserverRoot = strDir
                     End If
                     If GetPrintserverRoot.Length <> 0 Then Exit For
                 Next
@@ -713,7 +713,7 @@ Public Class clsBackup
                 AddLog("----")
             Else
                 'Prüfe ob es eine Datenbank oder 2 gibt... wobei die 2te mit 1 anfängt...
-                For Each sFilename As String In System.IO.Directory.GetFiles(System.Convert.ToString(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\").Replace("\\", "\"), "*.bak")
+                For Each sFilename As String In System.IO.Directory.GetFiles((WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\").Replace("\\", "\"), "*.bak")
                     'Prüfen ob diese Datenbank schon existiert..
                     For Each oDr As DataRow In WELROLOR.Backup.X5Backup.clsX5MandantenInfo.GetX5Mandanten.Select("Mandantenname LIKE '" & Replace(Mandantenname, "'", "''") & "'")
                         If oDr.Item("Mandantenname") = Mandantenname Then
@@ -1502,10 +1502,10 @@ Public Class clsBackup
                 strError = "Server Verbindungstest ist Fehlgeschlagen"
                 AddLog("  Server Verbindungstest ist Fehlgeschlagen:")
 
-                For Each strError1In As String In FTPServer.Errors
-                    strError &= Environment.NewLine & strError1In
+                For Each strFTPError As String In FTPServer.Errors
+                    strError &= Environment.NewLine & strFTPError
 
-                    AddLog("    " & strError1In)
+                    AddLog("    " & strFTPError)
                 Next
             Else
                 CheckFTP = True

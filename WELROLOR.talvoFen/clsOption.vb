@@ -11,7 +11,7 @@ Public Class clsOption
     Private mdtX5Printserver As DataTable
     Private mblnEncrypt As Boolean = True
     Private mblnSaveFTP As Boolean
-    Private mblnSaveTERRAFTP As Boolean
+    Private mblnSaveTresor As Boolean
     Private mblnTresorIntern As Boolean
     Private mblnSaveOnCD As Boolean
     Private mintCDRecorder As Integer
@@ -33,7 +33,7 @@ Public Class clsOption
         marX5Catalogs = New ArrayList
         mdtX5Printserver = Me.CreatePrintserverTable()
         mblnSaveFTP = False
-        mblnSaveTERRAFTP = False
+        mblnSaveTresor = False
         mblnSaveOnCD = False
         mblnSaveOnDisk = True
         marOtherFolders = New ArrayList
@@ -97,10 +97,10 @@ Public Class clsOption
     End Property
     <Category("Sicherungsoptionen"), Description("WELROLOR Tresor nutzen")> Public Property WELROLORTresor() As Boolean
         Get
-            Return (mblnSaveTERRAFTP)
+            Return (mblnSaveTresor)
         End Get
         Set(ByVal Value As Boolean)
-            mblnSaveTERRAFTP = Value
+            mblnSaveTresor = Value
         End Set
     End Property
     <Category("Sicherungsoptionen"), Description("WELROLOR Tresor intern (ohne Benutzerordner)")> Public Property WELROLORTresorIntern() As Boolean
@@ -305,8 +305,8 @@ Public Class clsOption
         Dim dsOptions As New DataSet("X5.Backup")
         Dim dtTemp As DataTable = Nothing
         Dim rwOptions As DataRow = Nothing
-        Dim dtTempReportPath As DataTable = Nothing
-        Dim dtTempQueryPath As DataTable = Nothing
+        Dim dtTempDirectories As DataTable = Nothing
+        Dim dtTempCatalogs As DataTable = Nothing
         Dim mblnReturn As Boolean = False
         With dsOptions
             Try
@@ -318,7 +318,7 @@ Public Class clsOption
                 rwOptions("savePrintserver") = mblnX5Printserver
                 rwOptions("OtherFiles") = mblnOtherFiles
                 rwOptions("saveFTP") = mblnSaveFTP
-                rwOptions("SaveWELROLOR") = mblnSaveTERRAFTP
+                rwOptions("SaveWELROLOR") = mblnSaveTresor
                 rwOptions("SaveWELROLORIntern") = mblnTresorIntern
                 rwOptions("SaveOptical") = mblnSaveOnCD
                 rwOptions("SaveDisk") = mblnSaveOnDisk
@@ -333,15 +333,15 @@ Public Class clsOption
 
                 dtTemp.Rows.Add(rwOptions)
 
-                dtTempQueryPath = Me.SaveCatalogs(Me.marX5Catalogs)
-                dtTempReportPath = Me.SaveDirectorys(Me.marOtherFolders)
+                dtTempCatalogs = Me.SaveCatalogs(Me.marX5Catalogs)
+                dtTempDirectories = Me.SaveDirectorys(Me.marOtherFolders)
                 If mdtX5Printserver Is Nothing Then
                     Me.CreatePrintserverTable()
                 End If
 
                 .Tables.Add(dtTemp)
-                .Tables.Add(dtTempQueryPath)
-                .Tables.Add(dtTempReportPath)
+                .Tables.Add(dtTempCatalogs)
+                .Tables.Add(dtTempDirectories)
 
                 Dim dtTempPrintserver As DataTable = Me.CreatePrintserverTable()
                 Dim dco As DataColumn
@@ -393,7 +393,7 @@ Public Class clsOption
                                     mblnX5Printserver = CType(rwOptions("savePrintserver"), Boolean)
                                     mblnOtherFiles = CType(rwOptions("OtherFiles"), Boolean)
                                     mblnSaveFTP = CType(rwOptions("saveFTP"), Boolean)
-                                    mblnSaveTERRAFTP = CType(rwOptions("SaveWELROLOR"), Boolean)
+                                    mblnSaveTresor = CType(rwOptions("SaveWELROLOR"), Boolean)
                                     mblnSaveOnCD = CType(rwOptions("SaveOptical"), Boolean)
                                     mblnSaveOnDisk = CType(rwOptions("SaveDisk"), Boolean)
                                     mstrDisk = CType(rwOptions("DiskPath"), String)
@@ -440,7 +440,7 @@ Public Class clsOption
                         End If
                     Next
                 Else
-                    Dim icount As Long = 0
+                    Dim lngVersion As Long = 0
                     Dim mblnError As Boolean = False
                     Dim mblnTablePresent As Boolean = False
                     Dim firstdb As String = ""
@@ -452,7 +452,7 @@ Public Class clsOption
                         For Each rwOptions In dstemp.Tables("Version").Rows
                             mblnTablePresent = True
                             If rwOptions.Table.Columns.Count = 2 Then
-                                icount = CType(rwOptions.Item(1), Long)
+                                lngVersion = CType(rwOptions.Item(1), Long)
                                 mblnError = False
                             Else
                                 mblnError = True
@@ -460,7 +460,7 @@ Public Class clsOption
                         Next
                     End If
                     If mblnTablePresent = False Or mblnError = True Then Throw New Exception(TALVOFEN_ERR_NICHT_UNTERSTUETZTE_BJB_DATEI_TXT & "Die Version, die Sie nutzen ist inkompatibel!", New Exception(CStr(101600001000L)))
-                    If icount <> 2 Then Throw New Exception(TALVOFEN_ERR_NICHT_UNTERSTUETZTE_BJB_DATEI_TXT, New Exception(CStr(101600001000L)))
+                    If lngVersion <> 2 Then Throw New Exception(TALVOFEN_ERR_NICHT_UNTERSTUETZTE_BJB_DATEI_TXT, New Exception(CStr(101600001000L)))
 
 
                     mblnTablePresent = False
