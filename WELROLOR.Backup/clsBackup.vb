@@ -118,37 +118,37 @@ Public Class clsBackup
     End Function
 
     Public Function BrowseFolders(ByVal sDirectory As String)
-        Dim hf As String
-        Dim Hauptfahrer As ArrayList = Nothing
+        Dim sOrdner As String
+        Dim arOrdner As ArrayList = Nothing
         Try
-            For Each hf In IO.Directory.GetDirectories(sDirectory)
-                If Hauptfahrer Is Nothing Then Hauptfahrer = New ArrayList
-                Hauptfahrer.Add(hf)
+            For Each sOrdner In IO.Directory.GetDirectories(sDirectory)
+                If arOrdner Is Nothing Then arOrdner = New ArrayList
+                arOrdner.Add(sOrdner)
             Next
 
         Catch ex As Exception
             Throw ex
         Finally
-            If Hauptfahrer Is Nothing Then Hauptfahrer = New ArrayList
+            If arOrdner Is Nothing Then arOrdner = New ArrayList
         End Try
-        Return Hauptfahrer
+        Return arOrdner
     End Function
 
     Public Function BrowseDrive() As ArrayList
-        Dim Hauptfahrer As ArrayList = Nothing
+        Dim arLaufwerke As ArrayList = Nothing
         Try
             For Each d As System.IO.DriveInfo In IO.DriveInfo.GetDrives
-                If Hauptfahrer Is Nothing Then Hauptfahrer = New ArrayList
+                If arLaufwerke Is Nothing Then arLaufwerke = New ArrayList
                 If d.DriveType = IO.DriveType.Fixed Or d.DriveType = IO.DriveType.Network Then
-                    Hauptfahrer.Add(d.Name)
+                    arLaufwerke.Add(d.Name)
                 End If
             Next
         Catch ex As Exception
             Throw ex
         Finally
-            If Hauptfahrer Is Nothing Then Hauptfahrer = New ArrayList
+            If arLaufwerke Is Nothing Then arLaufwerke = New ArrayList
         End Try
-        Return Hauptfahrer
+        Return arLaufwerke
     End Function
 
     Public Function BackItUp() As Boolean
@@ -367,7 +367,7 @@ Public Class clsBackup
                                 ErrorCounter += 1
                                 If ErrorCounter < 4 Then
                                     ' Ist die Keepalive-Einstellung aktiv, diese deaktivieren, ist sie deaktiviert, diese aktivieren
-                                    ofc.KeepAlive = Not CBool(ofc.KeepAlive)
+                                    ofc.KeepAlive = Not ofc.KeepAlive
                                     Continue Do
                                 End If
                             End If
@@ -896,7 +896,7 @@ Public Class clsBackup
                 ' Wiederherstellung der Datenbank
                 ' ==================================================================
 
-                For Each sFile As String In IO.Directory.GetFiles(Convert.ToString(WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\").Replace("\\", "\"), "*.bak")
+                For Each sFile As String In IO.Directory.GetFiles((WELROLOR.Tools.clsPath.Temp & "\WELROLOR\Dasi\").Replace("\\", "\"), "*.bak")
                     DBErfolg = True
                         ' Prüfen nach Dateien um zum Mandanten zu gelangen
                         For Each oRowX5 As DataRow In X5Backup.clsX5MandantenInfo.GetX5Mandanten(Nothing).Select("Mandantenname LIKE '" & Mandantenname.Replace("'", "''") & "'")
@@ -1527,9 +1527,9 @@ Public Class clsBackup
                 Try
                     oZip.Compress()
                 Catch ex As Exception
-                    Dim e1 As New Exception("102100004", ex)
-                    Dim e2 As New Exception(ex.Message, e1)
-                    Throw e2
+                    Dim exCode As New Exception("102100004", ex)
+                    Dim exCompress As New Exception(ex.Message, exCode)
+                    Throw exCompress
                 End Try
 
                 For Each sLogLine As String In oZip.LogFile
@@ -1587,7 +1587,7 @@ Public Class clsBackup
         CopyFile = False
         Dim Seconds As Double = 0
         Dim LETime As Double = 0
-        Dim FileSize As Double = 0
+        Dim prozent As Double = 0
         Try
             If (System.IO.File.Exists(SourceFile)) Then
                 If (System.IO.File.Exists(Destination)) Then
@@ -1600,9 +1600,9 @@ Public Class clsBackup
                     blocklaenge = quelle.Read(mydata, 0, mydata.Length)
                     If (blocklaenge > 0) Then
                         ziel.Write(mydata, 0, blocklaenge)
-                        FileSize = (CDbl(CDbl(ziel.Length) * 100) / CDbl(quelle.Length))
+                        prozent = (CDbl(ziel.Length) * 100 / CDbl(quelle.Length))
 
-                        Underprogress(CInt(FileSize), 100)
+                        Underprogress(CInt(prozent), 100)
 
 
                         kopierte_bytes = kopierte_bytes + blocklaenge
