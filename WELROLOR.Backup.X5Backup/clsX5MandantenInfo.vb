@@ -124,7 +124,7 @@ Public Class clsX5MandantenInfo
         Dim oMandantenDialog As Object
 
         Dim arLog As New ArrayList
-        Dim mandantenanzahl As Integer
+        Dim intMandantIndex As Integer
         Dim arMandantenIDs_intern As ArrayList = Nothing
         Try
 
@@ -154,7 +154,7 @@ Public Class clsX5MandantenInfo
 
             Else
                 ' The caller's list is used as is. Each element must convert to Integer, because
-                ' For Each assigns it to mandantenanzahl.
+                ' For Each assigns it to intMandantIndex.
                 arMandantenIDs_intern = arMandantenIDs
             End If
 
@@ -170,13 +170,13 @@ Public Class clsX5MandantenInfo
 
             arLog.Add("Erstelle Mandantendaten handler")
 
-            For Each mandantenanzahl In arMandantenIDs_intern
+            For Each intMandantIndex In arMandantenIDs_intern
 
-                arLog.Add("Mandant " & mandantenanzahl)
+                arLog.Add("Mandant " & intMandantIndex)
                 ' Progress reports the index itself as value, not its position in the list. With
                 ' explicit IDs 5 and 9 the event sees (5, 2) and then (9, 2), so value can exceed
                 ' maximum.
-                RaiseEvent Progress(mandantenanzahl, arMandantenIDs_intern.Count)
+                RaiseEvent Progress(intMandantIndex, arMandantenIDs_intern.Count)
 
                 'Nächsten gesetzten Mandanten auswählen
                 arLog.Add("  setmandant")
@@ -187,7 +187,7 @@ Public Class clsX5MandantenInfo
                 ' Convert.ToInt16 limits indices to 32767. A larger value throws
                 ' OverflowException, which ends the whole listing through the outer Catch instead
                 ' of skipping one tenant.
-                If oMandantenDialog.SetMandantByIndex("pp32", Convert.ToInt16(mandantenanzahl), True, False) Then
+                If oMandantenDialog.SetMandantByIndex("pp32", Convert.ToInt16(intMandantIndex), True, False) Then
 
                     arLog.Add("Mandant gesetted")
 
@@ -227,8 +227,8 @@ Public Class clsX5MandantenInfo
 
                 Else
                     arLog.Add("  Mandant nicht gesetted")
-                    arLog.Add(oMandantenDialog.LastErrorMsg & " Mandant ID: " & mandantenanzahl)
-                    AddError(oMandantenDialog.LastErrorMsg & "Mandant ID: " & mandantenanzahl)
+                    arLog.Add(oMandantenDialog.LastErrorMsg & " Mandant ID: " & intMandantIndex)
+                    AddError(oMandantenDialog.LastErrorMsg & "Mandant ID: " & intMandantIndex)
 
                 End If
 
@@ -287,23 +287,23 @@ Public Class clsX5MandantenInfo
     Public Shared Function GetDBName(ByVal MandantIndex As Integer) As String
 
         Dim oMandantenDialog As Object
-        Dim strMandantenname As String = ""
-        Dim ex2 As Exception
+        Dim strDBName As String = ""
+        Dim ex As Exception
 
         Try
 
             oMandantenDialog = CreateObject("LorveLio.clsMandantenDialog")
             If Not oMandantenDialog.SetMandantByIndex("PP32", Convert.ToSingle(MandantIndex)) Then
-                ex2 = New Exception(oMandantenDialog.LastErrorMsg)
-                Throw ex2
+                ex = New Exception(oMandantenDialog.LastErrorMsg)
+                Throw ex
             End If
-            strMandantenname = oMandantenDialog.GetMandantenDaten.DBName
+            strDBName = oMandantenDialog.GetMandantenDaten.DBName
 
         Catch ex1 As Exception
             Throw ex1
         End Try
 
-        Return strMandantenname
+        Return strDBName
 
     End Function
 
@@ -341,7 +341,7 @@ Public Class clsX5MandantenInfo
     ''' </summary>
     Public Shared Function RestoreX5DB(ByVal Bakfile As String, ByVal MandantName As String, ByVal sServer As String, ByVal sUser As String, ByVal sPasswort As String, Optional ByVal bOnlyRestore As Boolean = False) As String
         Dim oMandantenDialog As Object
-        Dim sLog As String = "X5"
+        Dim sDatenbank As String = "X5"
         Dim bCreated As Boolean = False
         Dim oConnection As Object
         Dim strDBName As String = ""
@@ -379,16 +379,16 @@ Public Class clsX5MandantenInfo
             ' The database name gets the "X5_" prefix unless it already has it. "Lager" becomes
             ' "X5_Lager", while "X5_Lager" stays unchanged.
             If MandantName.StartsWith("X5_") = False Then
-                sLog = "X5_" & MandantName
+                sDatenbank = "X5_" & MandantName
             Else
-                If MandantName <> "X5" Then sLog = MandantName
+                If MandantName <> "X5" Then sDatenbank = MandantName
             End If
 
             AddError("      Backupdatei: " & Bakfile)
             AddError("      SQL Server: " & sServer)
             AddError("      Benutzer: " & sUser)
             AddError("      Passwort: ********")
-            AddError("      Datenbank: " & sLog)
+            AddError("      Datenbank: " & sDatenbank)
 
             AddError("")
             AddError("")
@@ -401,7 +401,7 @@ Public Class clsX5MandantenInfo
             ' becomes "D:\Sich\a.bak", while a network path "\\server\share\a.bak" keeps its "\\".
             Bakfile = Bakfile.Substring(0, 1) & Bakfile.Substring(1).Replace("\\", "\")
 
-            oMandantendaten.DBName = sLog
+            oMandantendaten.DBName = sDatenbank
             oMandantendaten.DBPassword = sPasswort
             oMandantendaten.DBServerName = sServer
             oMandantendaten.DBUser = sUser
@@ -409,7 +409,7 @@ Public Class clsX5MandantenInfo
 
             AddError("      Stelle Mandant wieder her")
 
-            If Not oMandantenDialog.RestoreDatabaseFromFile(Bakfile, oMandantendaten, sLog) Then
+            If Not oMandantenDialog.RestoreDatabaseFromFile(Bakfile, oMandantendaten, sDatenbank) Then
 
                 strDBName = ""
                 AddError("Konnte Datenbank nicht zurücksichern: " & Bakfile)
@@ -427,10 +427,10 @@ Public Class clsX5MandantenInfo
 
                 ' The tenant list is read again after the restore. Single quotes are doubled for
                 ' the filter, but * and % in the name still act as LIKE wildcards. The tenant is
-                ' registered unless it already existed and bOnlyRestore is True, and sLog is
+                ' registered unless it already existed and bOnlyRestore is True, and sDatenbank is
                 ' returned even when registration fails, so check Errors.
                 If blMandantenPrüfungVorher = False Or bOnlyRestore = False Then
-                    AddError("      Datenrücksicherung von " & Bakfile & " nach " & sLog & " erfolgreich...lege nun Mandant an")
+                    AddError("      Datenrücksicherung von " & Bakfile & " nach " & sDatenbank & " erfolgreich...lege nun Mandant an")
                     bCreated = oMandantenDialog.CreateMandant(oMandantendaten, "PP32")
                     If bCreated = False Then
                         AddError("        Mandantanlage Fehlgeschlagen: " & oMandantendaten.MandantenName)
@@ -438,11 +438,11 @@ Public Class clsX5MandantenInfo
                     Else
                         AddError("      Mandant erfolgreich angelegt: " & oMandantendaten.MandantenName)
                     End If
-                    strDBName = sLog
+                    strDBName = sDatenbank
                 Else
-                    AddError("      Datenrücksicherung von " & Bakfile & " nach " & sLog & " erfolgreich")
+                    AddError("      Datenrücksicherung von " & Bakfile & " nach " & sDatenbank & " erfolgreich")
                     AddError("      Mandant wird nicht erstellt, da der Mandant schon vorhanden ist.")
-                    strDBName = sLog
+                    strDBName = sDatenbank
                 End If
 
             End If
@@ -553,7 +553,7 @@ Public Class clsX5MandantenInfo
                 ' throws with the server's message, so a file of the same name left by an earlier
                 ' backup is not taken for it. That path must hold the same file for SQL Server and
                 ' for this process, because File.Exists checks it locally.
-                If Not oMandantendialog.GetConnection.ExecuteSQL(Convert.ToString("BACKUP DATABASE """ & Replace(CStr(oMandantendialog.GetMandantenDaten.DBName), """", """""") & """ TO DISK = '" & Replace(strPath, "'", "''") & "\" & Replace(strBackup, "'", "''") & "' WITH FORMAT, INIT,  NAME = N'X5_Test4-Full Database Backup', SKIP, NOREWIND, NOUNLOAD,  STATS = 10")) Then
+                If Not oMandantendialog.GetConnection.ExecuteSQL("BACKUP DATABASE """ & Replace(CStr(oMandantendialog.GetMandantenDaten.DBName), """", """""") & """ TO DISK = '" & Replace(strPath, "'", "''") & "\" & Replace(strBackup, "'", "''") & "' WITH FORMAT, INIT,  NAME = N'X5_Test4-Full Database Backup', SKIP, NOREWIND, NOUNLOAD,  STATS = 10") Then
                     AddError(oMandantendialog.GetConnection.LastErrorMsg)
                     Throw New Exception("Die Datenbanksicherung ist fehlgeschlagen." & Environment.NewLine & oMandantendialog.GetConnection.LastErrorMsg)
                 End If
@@ -941,7 +941,7 @@ Public Class clsX5MandantenInfo
                 Else : Return True
                 End If
 
-            ElseIf (strComputername.ToLower.Contains(clsNetwork.GetHostName.ToLower) = True Or strComputername.ToLower.ToLower.Contains("localhost") = True) Then
+            ElseIf (strComputername.ToLower.Contains(clsNetwork.GetHostName.ToLower) = True Or strComputername.ToLower.Contains("localhost") = True) Then
                 Return True
             End If
 
